@@ -258,7 +258,7 @@ Public Class CALRERAChallan
                                         Optional ByVal pdtToDate As Date = #1/1/1900#, _
                                         Optional ByVal miPaymentDue As ChallanStatusEnum = ChallanStatusEnum.AllChallans, _
                                         Optional ByVal psSortOnColumn As String = "", _
-                                        Optional ByVal SortBy As System.Windows.Forms.SortOrder = SortOrder.Ascending) As DataSet
+                                        Optional ByVal SortBy As System.Windows.Forms.SortOrder = System.Windows.Forms.SortOrder.Ascending) As DataSet
 
         Dim lsSql As String
         Dim loDs As New DataSet
@@ -308,7 +308,7 @@ Public Class CALRERAChallan
                 pdtFromDate = Today
             End If
             If mlProposalID = 0 And psChallanType = "ALL" And psChallanNo = "ALL" Then
-                lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", "", " BETWEEN ")
+                lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", " AND ", " BETWEEN ")
             Else
                 lsSql = lsSql & GetDateRangeFilteration(pdtFromDate, pdtToDate, "ChallanDate", " AND ", " BETWEEN ")
             End If
@@ -319,15 +319,15 @@ Public Class CALRERAChallan
 
 
             If Len(Trim(psSortOnColumn)) > 0 AndAlso Regex.IsMatch(psSortOnColumn, "^[\w\s,\.\[\]]+$") Then
-                If SortBy = SortOrder.Ascending Then
+                If SortBy = System.Windows.Forms.SortOrder.Ascending Then
                     lsSql = lsSql & " order by " & psSortOnColumn & " ASC "
-                ElseIf SortBy = SortOrder.Descending Then
+                ElseIf SortBy = System.Windows.Forms.SortOrder.Descending Then
                     lsSql = lsSql & " order by " & psSortOnColumn & " DESC "
                 End If
             Else
-                If SortBy = SortOrder.Ascending Then
+                If SortBy = System.Windows.Forms.SortOrder.Ascending Then
                     lsSql = lsSql & " order by ChallanId ASC"
-                ElseIf SortBy = SortOrder.Descending Then
+                ElseIf SortBy = System.Windows.Forms.SortOrder.Descending Then
                     lsSql = lsSql & " order by ChallanId DESC"
                 End If
 
@@ -335,6 +335,7 @@ Public Class CALRERAChallan
 
             loDs = GetData(lsSql.ToString, "", Nothing, "TCDataSource")
             Ini_CALRERAChallan(loDs.Tables(0).Rows(0))
+            getBudgetDetails()
 
             Return loDs
 

@@ -251,6 +251,8 @@ Public Class NT_DocumentMaster
     Public Function getChildDocument(ByVal pyParentID As Int64) As DataTable
         Dim lsSQL As Text.StringBuilder = New Text.StringBuilder
         Try
+            lsSQL.Append(" Select * from NT_Document_Master where ParentID = @ParentID ")
+            Return clsDataAccessFunctions.GetData(lsSQL.ToString(), "", {New SqlClient.SqlParameter("@ParentID", pyParentID)}, "TCDataSource").Tables(0)
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NT_DocumentMaster", "getChildDocument", ex.Message)
 

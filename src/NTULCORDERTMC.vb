@@ -135,6 +135,12 @@ Public Class NTULCORDERTMC
 
     Public Function create()
         CreateWithNoTransaction()
+        Select Case UnderSection
+            Case ULCUnderSection.US84Order
+                CreateUS84Details()
+            Case ULCUnderSection.US22
+                CreateUS19Details()
+        End Select
     End Function
 
 
@@ -224,6 +230,12 @@ Public Class NTULCORDERTMC
 
             lsSQL.Append(" where ULCOrderID = ").Append(ULCOrderID)
             clsDataAccessFunctions.UpdateData(lsSQL.ToString, "TCDataSource")
+            Select Case UnderSection
+                Case ULCUnderSection.US84Order
+                    updateUS84Details()
+                Case ULCUnderSection.US22
+                    updateUS19Details()
+            End Select
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULCORDER", "Update", ex.Message)
             Throw (ex)
@@ -241,7 +253,7 @@ Public Class NTULCORDERTMC
     End Function
 
     Private Function updateUS84Details()
-        Dim lobjULCUS84Details As New ULCUS84DetailsCALRERA
+        Dim lobjULCUS84Details As New ULCUS84HeadCALRERA
         If ULCUS84.Count <> 0 Then
             lobjULCUS84Details = ULCUS84(0) 'always one Record
             lobjULCUS84Details.Update()
@@ -273,7 +285,7 @@ Public Class NTULCORDERTMC
     End Function
 
     Private Function deleteUS84()
-        Dim lobjULCUS84Details As New ULCUS84DetailsCALRERA
+        Dim lobjULCUS84Details As New ULCUS84HeadCALRERA
         lobjULCUS84Details = ULCUS84(0) 'always one Record
         lobjULCUS84Details.Delete()
     End Function

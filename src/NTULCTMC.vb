@@ -522,6 +522,7 @@ Public Class NTVerifyDocument
     Private ayRptDataTable As New DataTable
     Private ayDS As DataSet
     Public Function checkDocumentAttached(ByVal plProposalID As Long)
+        Return New NT_DocumentMaster().CheckDCRAttached(plProposalID)
 
     End Function
 
