@@ -28,7 +28,7 @@ Namespace RALNETEC.DataAccess
         Public Shared Sub ErrorLog(ByVal pdtDate As Date, ByVal psAssembly As String, ByVal psClassName As String, ByVal psMethod As String, ByVal psMessage As String)
             Dim lsPath As String = ConfigurationManager.AppSettings("ErrorLogPath")
             If String.IsNullOrEmpty(lsPath) Then Exit Sub
-            File.AppendAllText(lsPath, String.Join(vbTab, pdtDate.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture), psAssembly, psClassName, psMethod, psMessage) & Environment.NewLine)
+            File.AppendAllText(lsPath, String.Join(vbTab, pdtDate.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture), psAssembly, psClassName, psMethod, psMessage.Replace(vbCr, " ").Replace(vbLf, " ")) & Environment.NewLine)
         End Sub
 
     End Class
