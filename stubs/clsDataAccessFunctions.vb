@@ -45,7 +45,7 @@ Namespace RALNETEC.DataAccess
         Public Shared Function AddData(ByVal psSql As String, ByVal psTableName As String, Optional ByVal psDataSource As String = "DataSource") As Long
             Using loCommand As NpgsqlCommand = NewCommand(psSql, psDataSource, Nothing)
                 Dim loTable As Match = Regex.Match(loCommand.CommandText, "^\s*INSERT\s+INTO\s+([\w$""]+)", RegexOptions.IgnoreCase)
-                Dim lsIdentity As String = IdentityColumn(loTable.Groups(1).Value, loCommand.Connection)
+                Dim lsIdentity As String = If(loTable.Success, IdentityColumn(loTable.Groups(1).Value, loCommand.Connection), "")
                 If lsIdentity = "" Then
                     Run(loCommand, AddressOf loCommand.ExecuteNonQuery)
                     Return 0
