@@ -70,3 +70,20 @@ Friend Module TestSupport
     End Function
 
 End Module
+
+Friend Module DocumentRows
+
+    ''' <summary>
+    ''' The document master rows and the documents of case types 0 and 1 that the checklist and
+    ''' objection tests share: 3 and 4 (ownership group), 20, and 41 and 42 under 4.
+    ''' </summary>
+    Friend Sub DocumentMaster()
+        If CLng(Scalar("SELECT count(*) FROM NT_Document_Master WHERE DocumentID = 4")) > 0 Then Exit Sub
+        Exec("INSERT INTO NT_Document_Master (DocumentID, DocumentName, ParentID, DocumentGroupID, SortID) VALUES " &
+             "(3, 'Property card', NULL, 1, 1), (4, '7/12 extract', -1, 1, 2), (20, 'NA order', NULL, 2, 1), " &
+             "(41, '7/12 extract page 1', 4, 1, 1), (42, '7/12 extract page 2', 4, 1, 2)",
+             "INSERT INTO NT_Document_Process (DocumentProcessID, DocumentID, DocumentType) VALUES " &
+             "(1, 3, 2), (1, 4, 1), (1, 20, 3), (1, 41, 1), (0, 3, 1), (0, 4, 1), (0, 20, 1)")
+    End Sub
+
+End Module
