@@ -1,0 +1,179 @@
+Imports Xunit
+
+Public Class UlcTests
+
+    Private Shared Function NewUlc(ByVal plProposalID As Long, ByVal plExtractDetailID As Long, ByVal poOrder As NTULCORDERTMC) As NTULCTMC
+        Dim loUlc As New NTULCTMC
+        loUlc.ProposalID = plProposalID
+        loUlc.ExtractDetailID = plExtractDetailID
+        loUlc.DocumentStatus = NTULCTMC.ULCDocStatus.ULCORDER
+        loUlc.DocumentType = NTULCTMC.enDocumentType.Extract712
+        loUlc.GroupNo = 1
+        loUlc.OwnerName = "Ram"
+        loUlc.ULCORDER.Add(poOrder)
+        loUlc.Create()
+        Return loUlc
+    End Function
+
+    Private Shared Function NewOrder(ByVal piSection As NTULCORDERTMC.ULCUnderSection, ByVal psOrderNo As String) As NTULCORDERTMC
+        Dim loOrder As New NTULCORDERTMC
+        loOrder.UnderSection = piSection
+        loOrder.OrderNo = psOrderNo
+        loOrder.Remarks = "order"
+        Return loOrder
+    End Function
+
+    Private Shared Function Section84(ByVal psCaseNo As String, ByVal pdSurplus As Double) As ULCUS84HeadCALRERA
+        Dim loHead As New ULCUS84HeadCALRERA
+        loHead.CaseNo = psCaseNo
+        loHead.ResultDate = #3/15/2026#
+        loHead.SurplusArea = pdSurplus
+        loHead.ULCUS84Details.Add(New ULCUS84DetailsCALRERA With {.Village = "Wakad", .SNoHNo = "12/1", .SurplusArea = "20"})
+        Return loHead
+    End Function
+
+    Private Shared Function Loaded(ByVal plProposalID As Long, ByVal plExtractDetailID As Long) As NTULCTMC
+        Dim loUlc As New NTULCTMC
+        loUlc.GetULCByID(plProposalID, plExtractDetailID, 1)
+        Return loUlc
+    End Function
+
+    Private Shared Function OrderOf(ByVal poUlc As NTULCTMC) As NTULCORDERTMC
+        Return CType(poUlc.ULCORDER(0), NTULCORDERTMC)
+    End Function
+
+    <Fact>
+    Public Sub Ulc_Section84Order_CreateLoadUpdateDelete()
+        Dim loOrder As NTULCORDERTMC = NewOrder(NTULCORDERTMC.ULCUnderSection.US84Order, "ULC/84/1")
+        loOrder.ULCUS84.Add(Section84("C-1", 120.5))
+        Dim loNew As NTULCTMC = NewUlc(86001, 86101, loOrder)
+        Assert.True(loNew.ULCID > 0)
+
+        Dim loRead As NTULCTMC = Loaded(86001, 86101)
+        Assert.Equal(loNew.ULCID, loRead.ULCID)
+        Assert.Equal("ULC/84/1", OrderOf(loRead).OrderNo)
+        Dim loHead As ULCUS84HeadCALRERA = CType(OrderOf(loRead).ULCUS84(0), ULCUS84HeadCALRERA)
+        Assert.Equal("C-1", loHead.CaseNo)
+        Assert.Equal(#3/15/2026#, loHead.ResultDate)
+        Assert.Equal({"Wakad"}, loHead.ULCUS84Details.Cast(Of ULCUS84DetailsCALRERA)().Select(Function(d) d.Village).ToArray())
+
+        loRead.OwnerName = "Ram K"
+        OrderOf(loRead).OrderNo = "ULC/84/2"
+        loHead.CaseNo = "C-2"
+        loHead.ULCUS84Details = New ArrayList From {New ULCUS84DetailsCALRERA With {.Village = "Hinjewadi"}, New ULCUS84DetailsCALRERA With {.Village = "Marunji"}}
+        loRead.Create()
+        Dim loAgain As NTULCTMC = Loaded(86001, 86101)
+        Assert.Equal("ULC/84/2", OrderOf(loAgain).OrderNo)
+        Dim loHeadAgain As ULCUS84HeadCALRERA = CType(OrderOf(loAgain).ULCUS84(0), ULCUS84HeadCALRERA)
+        Assert.Equal("C-2", loHeadAgain.CaseNo)
+        Assert.Equal(2, loHeadAgain.ULCUS84Details.Count)
+        Assert.Equal("Ram K", loAgain.GetULCList(86001).Tables(0).Rows(0)("OwnerName"))
+        Assert.Equal(1, OrderOf(loAgain).getULCORDERList(loAgain.ULCID).Tables(0).Rows.Count)
+
+        loAgain.Delete()
+        Assert.Equal(0, loAgain.GetULCList(86001).Tables(0).Rows.Count)
+        Assert.Equal(0, Rows("SELECT * FROM NT_ULCOrder WHERE ULCID = " & loNew.ULCID).Count)
+        Assert.Equal(0, Rows("SELECT * FROM NT_ULCUnderSection84 WHERE ULCUS84ID = " & loHeadAgain.ULCUS84ID).Count)
+    End Sub
+
+    <Fact>
+    Public Sub Ulc_Section19Order_CreateLoadUpdateDelete()
+        Dim loOrder As NTULCORDERTMC = NewOrder(NTULCORDERTMC.ULCUnderSection.US22, "ULC/22/1")
+        loOrder.ULCUS19.Add(New ULCUS19DetailCALRERA With {.Exemptions = 2, .Area = 33.5})
+        NewUlc(86002, 86102, loOrder)
+
+        Dim loRead As NTULCTMC = Loaded(86002, 86102)
+        Dim loDetail As ULCUS19DetailCALRERA = CType(OrderOf(loRead).ULCUS19(0), ULCUS19DetailCALRERA)
+        Assert.Equal(OrderOf(loRead).ULCOrderID, loDetail.ULCOrderID)
+        Assert.Equal(2, loDetail.Exemptions)
+        Assert.Equal(33.5, loDetail.Area)
+
+        loDetail.Exemptions = 3
+        loRead.UpDate()
+        Dim loAgain As NTULCTMC = Loaded(86002, 86102)
+        Assert.Equal(3, CType(OrderOf(loAgain).ULCUS19(0), ULCUS19DetailCALRERA).Exemptions)
+
+        loAgain.Delete()
+        Assert.Equal(0, Rows("SELECT * FROM NT_US19Detail WHERE ULCOrderID = " & loDetail.ULCOrderID).Count)
+        Assert.Equal(0, Loaded(86002, 86102).ProposalID)
+    End Sub
+
+    <Fact>
+    Public Sub Ulc_DeleteULCAndDeleteULCByID()
+        Dim loOrder As NTULCORDERTMC = NewOrder(NTULCORDERTMC.ULCUnderSection.US22, "ULC/22/2")
+        loOrder.ULCUS19.Add(New ULCUS19DetailCALRERA With {.Exemptions = 1, .Area = 10})
+        Dim loUlc As NTULCTMC = NewUlc(86003, 86103, loOrder)
+        NewUlc(86003, 86104, NewOrder(NTULCORDERTMC.ULCUnderSection.US20a1, "ULC/20/1"))
+
+        ' DeleteULC removes the record picked by proposal, extract and group, with its order and
+        ' section 19 detail, in one batch.
+        Dim loPick As New NTULCTMC With {.ProposalID = 86003, .ExtractDetailID = 86103, .GroupNo = 1}
+        loPick.DeleteULC()
+        Assert.Equal({86104L}, loPick.GetULCList(86003).Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CLng(r("ExtractDetailID"))).ToArray())
+        Assert.Equal(0, Rows("SELECT * FROM NT_ULCOrder WHERE ULCID = " & loUlc.ULCID).Count)
+        Assert.Equal(0, Rows("SELECT * FROM NT_US19Detail WHERE ULCOrderID = " & loOrder.ULCOrderID).Count)
+
+        Assert.True(loPick.DeleteULCByID(86003))
+        Assert.Equal(0, loPick.GetULCList(86003).Tables(0).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Section20a1_CreateLoadAndUpdateReplacingRows()
+        Exec("INSERT INTO NT_US20TableScheme_Master (ID, Description, Type) VALUES (87007, 'One room', 'T'), (87008, 'Two rooms', 'T'), (87009, 'Shops', 'S')")
+        Dim loNew As New ULCUS20a1
+        loNew.ULCOrderID = 87001
+        loNew.TypeOfScheme = 2
+        loNew.InwardNo = "IN/5"
+        loNew.ApplicationDate = #5/5/2026#
+        loNew.NetArea = 900.25
+        loNew.ULCUS20aTableScheme.Add(New ULCUS20a1TableScheme With {.ValueID = 87007, .NoofTenemets = 10})
+        loNew.ULCUS20aTableScheme.Add(New ULCUS20a1TableScheme With {.ValueID = 87008, .NoofTenemets = 12, .NoofTenemetsToSold = 4})
+        loNew.Create()
+        Assert.True(loNew.ULCUS20a1ID > 0)
+
+        Dim loRead As New ULCUS20a1
+        loRead.getUS20a1Head(87001)
+        Assert.Equal(loNew.ULCUS20a1ID, loRead.ULCUS20a1ID)
+        Assert.Equal("IN/5", loRead.InwardNo)
+        Assert.Equal(#5/5/2026#, loRead.ApplicationDate)
+        Assert.Equal(900.25, loRead.NetArea)
+        Assert.Equal(2, loRead.IsUS84AmgSubmitted)
+        Assert.Equal({10.0, 12.0}, loRead.ULCUS20aTableScheme.Cast(Of ULCUS20a1TableScheme)().Select(Function(s) s.NoofTenemets).OrderBy(Function(n) n).ToArray())
+        Assert.Equal({"One room", "Two rooms"}, loRead.getULCUS20aTableSchemeDataSet().Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("TSDesc"))).OrderBy(Function(s) s).ToArray())
+
+        loRead.BuildUpAreaSold = 75.5
+        loRead.ULCUS20aTableScheme = New ArrayList From {New ULCUS20a1TableScheme With {.ValueID = 87009, .NoofTenemets = 3}}
+        loRead.Update()
+        Dim loAgain As New ULCUS20a1
+        loAgain.getUS20a1Head(87001, loNew.ULCUS20a1ID)
+        Assert.Equal(75.5, loAgain.BuildUpAreaSold)
+        Assert.Equal({87009L}, loAgain.ULCUS20aTableScheme.Cast(Of ULCUS20a1TableScheme)().Select(Function(s) s.ValueID).ToArray())
+
+        Assert.Equal({"Shops"}, New ULCUS20a1TableScheme().GetTableSchemMaster(psType:="S").Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("TSDESC"))).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub AutoDCRTenementsAndSurplusArea_OfAProposal()
+        Exec("INSERT INTO NT_ExtractDetails (ExtractDetailID, ExtractID, ProposalID, UtaraNo) VALUES (88101, 1, 88001, '7'), (88102, 1, 88001, '9')")
+        Dim laTenements As New List(Of Double)
+        For Each llExtract As Long In {88102, 88101}
+            Dim loUlc As NTULCTMC = NewUlc(88001, llExtract, NewOrder(NTULCORDERTMC.ULCUnderSection.US20a1, "ULC/20/" & llExtract))
+            Dim loApplication As New ULCUS20a1
+            loApplication.ULCOrderID = OrderOf(loUlc).ULCOrderID
+            ' Value 20 is outside 7 to 18 and is not returned.
+            For Each liValue As Integer In {9, 20, 8}
+                loApplication.ULCUS20aTableScheme.Add(New ULCUS20a1TableScheme With {.ValueID = liValue, .NoofTenemets = llExtract - 88000 + liValue})
+            Next
+            loApplication.Create()
+        Next
+        ' Ordered by the extract's UtaraNo, then by ValueID.
+        Assert.Equal({109.0, 110.0, 110.0, 111.0}, New NTULCTMC().GetDataForAutoDCR(88001).Cast(Of Double)().ToArray())
+        Assert.Empty(New NTULCTMC().GetDataForAutoDCR(88999))
+
+        Dim loOrder As NTULCORDERTMC = NewOrder(NTULCORDERTMC.ULCUnderSection.US84Order, "ULC/84/9")
+        loOrder.ULCUS84.Add(Section84("C-9", 250.75))
+        NewUlc(88002, 88201, loOrder)
+        Assert.Equal(250.75, New NTULCTMC().getSurplusArea(88002, 88201))
+    End Sub
+
+End Class
