@@ -50,12 +50,16 @@ Friend Module TestSupport
         Dim loWatcher As New Thread(
             Sub()
                 Do Until loStop.WaitOne(20)
-                    For Each loForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                        If loClosed.Add(loForm) Then
-                            laTexts.Add(CStr(loForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(loForm)))
-                            loForm.Invoke(New MethodInvoker(AddressOf loForm.Close))
-                        End If
-                    Next
+                    Try
+                        For Each loForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                            If loClosed.Add(loForm) Then
+                                laTexts.Add(CStr(loForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(loForm)))
+                                loForm.Invoke(New MethodInvoker(AddressOf loForm.Close))
+                            End If
+                        Next
+                    Catch loEx As InvalidOperationException
+                        ' The list of open forms changed while it was read: look again.
+                    End Try
                 Loop
             End Sub)
         loWatcher.IsBackground = True
