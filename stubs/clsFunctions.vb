@@ -1,6 +1,6 @@
-' Stand-in for clsFunctions and clsDBFunctions of the maker's data-access library RALNETEC.DataAccess, which is not
-' available here. GetQuote's Boolean, which callers pass as False or leave out, means "an empty or
-' missing text is written as NULL": with False it is written as ''.
+' Stand-in for clsFunctions and clsDBFunctions of the maker's data-access library
+' RALNETEC.DataAccess, which is not available here. GetQuote's Boolean, which callers pass as False
+' or leave out, means "an empty or missing text is written as NULL": with False it is written as ''.
 Imports System.Configuration
 Imports System.Globalization
 Imports System.IO
