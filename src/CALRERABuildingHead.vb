@@ -177,7 +177,8 @@ Public Class CALRERABuildingHead
 
 	''' <summary>
 	''' Replaces rather than merges: all stored detail rows of this header are deleted, then
-	''' each listed object is saved under this header's ID. An empty list leaves no details.
+	''' each listed object, loaded or new, is inserted again under this header's ID. An empty
+	''' list leaves no details.
 	''' </summary>
 	Private Sub SaveDetails()
 		Dim lsSQL As String
@@ -189,6 +190,7 @@ Public Class CALRERABuildingHead
 		' stops this loop nor skips the header's commit.
 		For Each lcBuildingDetails In mAlBuildingDetails
 			lcBuildingDetails.BuildingHeadID = Me.BuildingHeadID
+			lcBuildingDetails.BuildingID = 0
 			lcBuildingDetails.Save()
 		Next
 	End Sub

@@ -363,6 +363,7 @@ Public Class CALRERAChallan
         BranchName = pyDataRow.Item("BranchName")
         BankName = pyDataRow.Item("BankName")
         VerificationDate = pyDataRow.Item("VerificationDate")
+        ChallanStatus = pyDataRow.Item("ChallanStatus")
 
     End Sub
 

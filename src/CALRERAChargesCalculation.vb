@@ -344,8 +344,11 @@ Public Class CALRERAChargesCalculation
                 Dim ay As DataRow
                 For i = 0 To iRowCount - 1
                     ay = odtCheck.Rows(i)
-                    ' strDesc, Area and Rate are shared across iterations. When a charge matches
-                    ' no conditional rule, they still hold the values of an earlier ID.
+                    ' Each head starts from its own budget description and no figures. A rule
+                    ' row that applies hands back its description and sets Area and Rate.
+                    strDesc = ay("Description")
+                    Me.Area = 0
+                    Me.Rate = 0
                     mdAmt = getCalculateChargesCALRERA(CLng(ay("ID")), strDesc, miPtype)
                     ' Charge 1111 is folded into 1007 rather than listed on its own. A -1 failure
                     ' on 1007 is replaced by a positive 1111 amount.
@@ -375,8 +378,6 @@ Public Class CALRERAChargesCalculation
 
                         row("ID") = ay("ID")
                         row("Description") = strDesc
-                        ' These come from the last calcFinal call, which may belong to an earlier
-                        ' ID if this one matched no rule.
                         row("Area") = Me.Area()
                         row("Rate") = Me.Rate()
                         row("Amount") = mdAmt
@@ -574,6 +575,7 @@ Public Class CALRERAChargesCalculation
                         ' A row without a condition applies unconditionally and ends the search.
                         ' Rows after it are never reached.
                         CalculateCharges = calcFinal(mdArea, mdRateAmt, mdDefalutAmt, Min, Max)
+                        strDesc = strDescription
                         Exit Function
                     End If
                     ay = Nothing

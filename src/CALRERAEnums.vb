@@ -348,8 +348,9 @@ Public Class NT_PlotExtractDetails
         Dim lsQuery As String
         Dim ayPlotExtractDetails As DataTable
         Try
-            lsQuery = " SELECT PlotID,PlotExtactID,PlotDesc,NoOfExtract " & _
+            lsQuery = " SELECT PlotID,NT_PlotExtractDetails.PlotExtactID,PlotDesc,NT_PlotExtractDetails.NoOfExtract,PEHead.ExtractType " & _
                       " FROM NT_PlotExtractDetails " & _
+                      " Left Outer join NT_PlotExtractHead PEHead on PEHead.PlotExtactID = NT_PlotExtractDetails.PlotExtactID " & _
                       " WHERE PlotID = " & piPlotID
             ayPlotExtractDetails = clsDataAccessFunctions.GetData(lsQuery, , , "TCDataSource").Tables(0)
             ' When no row matches, the properties keep their current values.
@@ -544,12 +545,14 @@ Public Class NT_PlotExtractHead
     Private Sub SaveDetails()
         Dim lsQuery As String
         Dim objPlotExtractDetails As NT_PlotExtractDetails
-        ' The head's detail rows are deleted first. Every entry in the list is then saved under
-        ' this head's ID, so the list must hold the complete set of plots.
+        ' The head's detail rows are deleted first. Every entry in the list, loaded or new, is
+        ' then inserted again under this head's ID, so the list must hold the complete set of
+        ' plots.
         lsQuery = "DELETE FROM NT_PlotExtractDetails WHERE PlotExtactID = " & PlotExtactID
         clsDataAccessFunctions.DeleteData(lsQuery, "TCDataSource")
         For Each objPlotExtractDetails In mAlPlotExtractDetails
             objPlotExtractDetails.PlotExtactID = PlotExtactID
+            objPlotExtractDetails.PlotID = 0
             objPlotExtractDetails.Save()
         Next
     End Sub

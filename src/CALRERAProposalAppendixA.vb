@@ -1742,6 +1742,11 @@ Public Class CALRERAProposalAppendixA
         Me.CaseTrack = pyDataRow("CaseTrack")
         Me.WardID = pyDataRow("WardID")
         Me.ActionID = pyDataRow("ActionID")
+        Me.IsAbuttingTwoStreet = pyDataRow("IsAbuttingTwoStreet")
+        Me.FstStreetPescribedWidth = pyDataRow("FstStreetPescribedWidth")
+        Me.FstStreetExitingWidth = pyDataRow("FstStreetExitingWidth")
+        Me.HowManyTrees = pyDataRow("HowManyTrees")
+        Me.NoOfTreesAffected = pyDataRow("NoOfTreesAffected")
     End Sub
 
 #End Region
@@ -2052,6 +2057,7 @@ Public Class CALRERAProposalAppendixA
             ' row at 1, and each later one adds 1 to the stored value.
             If ldtDocumentNo.Rows.Count = 0 Then
                 llCounter = 1
+                lsDocumentNo = psPrefix
                 lsSql = " INSERT INTO Proposal_Config(Prefix,CurrentIncount,LocId,Type) VALUES(" & GetQuote(psPrefix) & ", " & llCounter & "," & pyLocId & "," & pyType & ")"
                 AddData(lsSql, "Proposal_Config", "TCDataSource")
             Else
@@ -2065,8 +2071,8 @@ Public Class CALRERAProposalAppendixA
                 UpdateData(lsSql, "TCDataSource")
             End If
             ' A location short name replaces the Prefix read from Proposal_Config, so the stored
-            ' prefix shows only when pyLocId is 0. On the first call for a type and location
-            ' nothing is read, so no prefix is in front unless a location is given.
+            ' prefix shows only when pyLocId is 0. On the first call for a type and location the
+            ' caller's prefix, which the new row stores, is in front.
             If pyLocId <> 0 Then
                 lsSql = " select LocationShortName from Record$location where locationid = " & pyLocId
                 lsDocumentNo = GetValue(lsSql, "DataSource")

@@ -129,6 +129,7 @@ Public Class CALRERAReconcilChallan
             Create = clsDataAccessFunctions.AddData(sbSql.ToString, "BPTMC_ReconcilChallan", "TCDataSource")
             clsDataAccessFunctions.CommitTrans(blnIsTransPending)
         Catch EX As Exception
+            clsDataAccessFunctions.RollBackTrans(blnIsTransPending)
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CALRERAReconcilChallan", "Create", EX.Message)
             Throw (EX)
         Finally

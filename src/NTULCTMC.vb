@@ -228,7 +228,7 @@ Public Class NTULCTMC
         Dim pyDS As DataSet
         Dim lsSQL As New System.Text.StringBuilder
         Try
-            lsSQL.Append(" Select ULCID, ProposalID, ExtractDetailID, DocumentStatus, GroupNo, OwnerName " _
+            lsSQL.Append(" Select ULCID, ProposalID, ExtractDetailID, DocumentStatus, GroupNo, OwnerName ,DocumentType" _
             ).Append(" From NT_ULC where 1 = 1 ")
             lsSQL.Append(" AND ProposalID = ").Append(plProposalID)
             lsSQL.Append(" AND ExtractDetailID = ").Append(plExtractDetailID)
@@ -257,16 +257,14 @@ Public Class NTULCTMC
         End Try
     End Function
 
-    ''' <summary>
-    ''' OwnerName and DocumentType are not read here, so they keep whatever values the instance
-    ''' already had.
-    ''' </summary>
     Friend Sub Ini_NTULC(ByVal pyDataRow As DataRow)
         ULCID = pyDataRow("ULCID")
         ProposalID = pyDataRow("ProposalID")
         ExtractDetailID = pyDataRow("ExtractDetailID")
         DocumentStatus = pyDataRow("DocumentStatus")
         GroupNo = pyDataRow("GroupNo")
+        OwnerName = pyDataRow("OwnerName")
+        DocumentType = pyDataRow("DocumentType")
     End Sub
 
     Friend Function getULCOrder()

@@ -92,6 +92,7 @@ Public Class ULCUS19DetailCALRERA
             SqlStr.Append(" UPDate NT_US19Detail set  ")
             SqlStr.Append(" ULCOrderID = ").Append(ULCOrderID)
             SqlStr.Append(",").Append(" Exemptions = ").Append(Exemptions)
+            SqlStr.Append(",").Append(" Area = ").Append(Area)
             SqlStr.Append(" where ULCOrderID = ").Append(ULCOrderID)
             clsDataAccessFunctions.UpdateData(SqlStr.ToString, "TCDataSource")
         Catch ex As Exception

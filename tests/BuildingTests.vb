@@ -35,14 +35,20 @@ Public Class BuildingTests
         Assert.Equal(Today, loRead.CreatedOn)
         Assert.Equal({"Wing A", "Wing B"}, Names(loRead))
 
+        ' The loaded rows are stored again beside a new one, each once.
         loRead.AreaZone = "C-1"
-        loRead.objBuildingDetails = New ArrayList From {NewBuilding("Tower")}
+        loRead.objBuildingDetails.Add(NewBuilding("Tower"))
         loRead.Save()
         Dim loAgain As New CALRERABuildingHead
         loAgain.GetBuildingHead(74001)
         Assert.Equal("C-1", loAgain.AreaZone)
         Assert.Equal(Today, loAgain.LastModified)
-        Assert.Equal({"Tower"}, Names(loAgain))
+        Assert.Equal({"Tower", "Wing A", "Wing B"}, Names(loAgain))
+
+        ' A list without a row drops it.
+        loAgain.objBuildingDetails.RemoveAt(0)
+        loAgain.Save()
+        Assert.Equal(2, Rows("SELECT * FROM BPTMC_BuildingDetails WHERE BuildingHeadID = " & loHead.BuildingHeadID).Count)
     End Sub
 
     <Fact>

@@ -66,8 +66,15 @@ Public Class ChallanTests
         loRead.TotalChallanAmount = 1600
         loRead.ChallanStatus = CALRERAChallan.ChallanStatusEnum.Paid
         loRead.updateCALRERAChallan()
+        ' A paid challan loads as paid, and stays so when another field is saved.
+        Dim loAgain As New CALRERAChallan
+        loAgain.GetChallanRecord(75101)
+        Assert.Equal(CALRERAChallan.ChallanStatusEnum.Paid, loAgain.ChallanStatus)
+        loAgain.BranchName = "Camp"
+        loAgain.updateCALRERAChallan()
         Dim loPaid As DataSet = New CALRERAChallan().GetChallanRecord(75101, loNew.ChallanId, "Normal,Penalty", "CH/1", miPaymentDue:=CALRERAChallan.ChallanStatusEnum.Paid)
         Assert.Equal(1600.0, loPaid.Tables(0).Rows(0)("TotalChallanAmount"))
+        Assert.Equal("Camp", loPaid.Tables(0).Rows(0)("BranchName"))
         Assert.Null(New CALRERAChallan().GetChallanRecord(75101, miPaymentDue:=CALRERAChallan.ChallanStatusEnum.UnPaid))
     End Sub
 
@@ -138,6 +145,22 @@ Public Class ChallanTests
 
         Assert.Equal({76400L, 76200L}, IDs(loAgain.GetReconciliationChallan(75501, "ChallanNo", SortOrderEnum.DESCENDING), "ChallanId"))
         Assert.Equal({76200L, 76400L}, IDs(loAgain.GetReconciliationChallan(75501), "ChallanId"))
+    End Sub
+
+    <Fact>
+    Public Sub ReconcilChallan_FailedCreateLeavesLaterSavesCommitted()
+        ' NaN is not a number the database takes, so this insert fails.
+        Dim loBad As New CALRERAReconcilChallan With {.ChallanId = 75601, .ProposalID = 75601, .ChallanAmount = Double.NaN}
+        Assert.ThrowsAny(Of Exception)(Function() loBad.Create())
+        Dim loGood As New CALRERAReconcilChallan With {.ChallanId = 75602, .ProposalID = 75601, .ChallanAmount = 10}
+        loGood.Create()
+
+        ' Read on a connection of its own, which sees only what was committed.
+        Using loOther As New Npgsql.NpgsqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings("TCDataSource").ConnectionString)
+            loOther.Open()
+            Dim loCount As New Npgsql.NpgsqlCommand("SELECT count(*) FROM BPTMC_ReconcilChallan WHERE ProposalID = 75601", loOther)
+            Assert.Equal(1L, loCount.ExecuteScalar())
+        End Using
     End Sub
 
 End Class

@@ -37,20 +37,28 @@ Public Class ChargesTests
         Rules(1003)
         Rules(1007, {"1 = 1", "10", 3, 0, "0", "0"})
         Rules(1111, {"1 = 1", "5", 4, 0, "0", "0"})
-        Rules(1009, {"1 = 1", ":FSIR:", 100, 0, "0", "0"})
+        Rules(1009, {Nothing, ":FSIR:", 100, 0, "0", "0"})
         Rules(1010, {"1 = 1", "0", 0, 0, "0", "0"})
         Dim loCharges As New CALRERAChargesCalculation
         loCharges.GrossPlotArea = 200
         loCharges.ProposedFSIResidentail = 1.5
 
-        Dim loTable As DataTable = loCharges.CalculateLORRETORCharges().Tables(0)
+        Dim loTable As DataTable = Nothing
+        ClosingMessageBoxes(Sub() loTable = loCharges.CalculateLORRETORCharges().Tables(0))
         ' 1003 has no rule rows: its -1 shows as 0. 1111 is folded into 1007 (30 + 20). 1010
         ' comes to 0 and is left out, as heads past 1008 show only with an amount.
         Assert.Equal({"1001", "1003", "1007", "1009"}, loTable.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("ID"))).ToArray())
         Assert.Equal({400D, 0D, 50D, 150D}, loTable.Rows.Cast(Of DataRow)().Select(Function(r) CDec(r("Amount"))).ToArray())
-        Assert.StartsWith("Scrutiny fee", CStr(loTable.Rows(0)("Description")))
-        Assert.Equal(200D, loTable.Rows(0)("Area"))
-        Assert.Equal(2D, loTable.Rows(0)("Rate"))
+        ' Each row shows its own head, and no figures where no rule row gave them.
+        Dim laHeads As String() = {"Scrutiny fee", "Security deposit", "Development charges", "Cess"}
+        For i As Integer = 0 To 3
+            Assert.StartsWith(laHeads(i), CStr(loTable.Rows(i)("Description")))
+        Next
+        ' The blank-condition row of 1009 hands back its working too.
+        Assert.Contains("RESULT = 150", CStr(loTable.Rows(3)("Description")))
+        Assert.Equal({200D, 2D}, {CDec(loTable.Rows(0)("Area")), CDec(loTable.Rows(0)("Rate"))})
+        Assert.Equal({0D, 0D}, {CDec(loTable.Rows(1)("Area")), CDec(loTable.Rows(1)("Rate"))})
+        Assert.Equal({1.5D, 100D}, {CDec(loTable.Rows(3)("Area")), CDec(loTable.Rows(3)("Rate"))})
     End Sub
 
     <Fact>

@@ -119,6 +119,14 @@ Public Class PlotTests
         Assert.Equal({"S.No. 4/1", "S.No. 4/2"}, laPlots.Select(Function(p) p.PlotDesc).OrderBy(Function(s) s).ToArray())
         Assert.All(laPlots, Sub(p) Assert.Equal(NT_PlotExtractHead.enExtractType.A712Extract, p.ExtractType))
 
+        ' Saved as loaded, with one field changed, the head keeps its plot rows.
+        loRead.NoOfExtract = 4
+        loRead.Save()
+        Dim loAgain As New NT_PlotExtractHead
+        loAgain.GetPlotExtract(73001, NT_PlotExtractHead.enExtractType.A712Extract)
+        Assert.Equal(4, loAgain.NoOfExtract)
+        Assert.Equal({"S.No. 4/1", "S.No. 4/2"}, loAgain.objPlotExtractDetails.Cast(Of NT_PlotExtractDetails)().Select(Function(p) p.PlotDesc).OrderBy(Function(s) s).ToArray())
+
         Dim loPRC As New NT_PlotExtractHead
         loPRC.GetPlotExtract(73001, NT_PlotExtractHead.enExtractType.PRC)
         Assert.Equal(0, loPRC.objPlotExtractDetails.Count)
@@ -131,17 +139,23 @@ Public Class PlotTests
 
     <Fact>
     Public Sub PlotExtractRow_SaveUpdateAndLoad()
+        Dim loHead As New NT_PlotExtractHead
+        loHead.ProposalID = 73101
+        loHead.ExtractType = NT_PlotExtractHead.enExtractType.PRC
+        loHead.Save()
         Dim loPlot As NT_PlotExtractDetails = NewPlotRow("CTS 88")
-        loPlot.PlotExtactID = 73101
+        loPlot.PlotExtactID = loHead.PlotExtactID
         loPlot.Save()
         Assert.True(loPlot.PlotID > 0)
         loPlot.NoOfExtract = 4
         loPlot.Save()
 
+        ' The row carries its head's ExtractType.
         Dim loRead As New NT_PlotExtractDetails
-        loRead.GetPlotExtractDetails(loPlot.PlotID)
+        Assert.Equal("", ErrorLogDuring(Sub() loRead.GetPlotExtractDetails(loPlot.PlotID)))
+        Assert.Equal(NT_PlotExtractHead.enExtractType.PRC, loRead.ExtractType)
         Assert.Equal(loPlot.PlotID, loRead.PlotID)
-        Assert.Equal(73101, loRead.PlotExtactID)
+        Assert.Equal(loHead.PlotExtactID, loRead.PlotExtactID)
         Assert.Equal("CTS 88", loRead.PlotDesc)
         Assert.Equal(4, loRead.NoOfExtract)
     End Sub

@@ -15,6 +15,11 @@ Public Class ProposalAppendixTests
         loNew.ActionID = 62001
         loNew.NoOfLifts = 2
         loNew.SectionRemarks5 = "ready"
+        loNew.IsAbuttingTwoStreet = 1
+        loNew.FstStreetPescribedWidth = 4.5
+        loNew.FstStreetExitingWidth = 5.5
+        loNew.HowManyTrees = 6.5
+        loNew.NoOfTreesAffected = 5
         loNew.CreateProposalAnnexureA()
         Assert.True(loNew.ProposalID > 0)
 
@@ -30,6 +35,7 @@ Public Class ProposalAppendixTests
         Assert.Equal(2, loRead.IsULCCleareanceObtain)
         Assert.Equal(2, loRead.NoOfLifts)
         Assert.Equal("ready", loRead.SectionRemarks5)
+        Assert.Equal({1.0, 4.5, 5.5, 6.5, 5.0}, {loRead.IsAbuttingTwoStreet, loRead.FstStreetPescribedWidth, loRead.FstStreetExitingWidth, loRead.HowManyTrees, loRead.NoOfTreesAffected})
 
         loRead.Title = "Shop block"
         loRead.NoOfLifts = 3
@@ -39,6 +45,7 @@ Public Class ProposalAppendixTests
         Assert.Equal(loNew.ProposalID, loByDoc.ProposalID)
         Assert.Equal("Shop block", loByDoc.Title)
         Assert.Equal(3, loByDoc.NoOfLifts)
+        Assert.Equal({1.0, 4.5, 5.5, 6.5, 5.0}, {loByDoc.IsAbuttingTwoStreet, loByDoc.FstStreetPescribedWidth, loByDoc.FstStreetExitingWidth, loByDoc.HowManyTrees, loByDoc.NoOfTreesAffected})
 
         Assert.True(loByDoc.UpdateProposalActionID(loNew.ProposalID, 62002))
         Dim loByAction As New CALRERAProposalAppendixA
@@ -56,9 +63,10 @@ Public Class ProposalAppendixTests
         Assert.Equal("PNE/0002/" & lsYear, loProposal.getDocumentSerialNo(631, 63001, "BP"))
         ' Another type at the same location has a counter of its own.
         Assert.Equal("PNE/0001/" & lsYear, loProposal.getDocumentSerialNo(632, 63001))
-        ' Without a location the stored prefix leads, from the second number on.
-        Assert.Equal("0001/" & lsYear, loProposal.getDocumentSerialNo(633, 0, "BP"))
-        Assert.Equal("BP0002/" & lsYear, loProposal.getDocumentSerialNo(633, 0, "BP"))
+        ' Without a location the caller's prefix leads the first number, and the stored one the
+        ' numbers after it.
+        Assert.Equal("BP/0001/" & lsYear, loProposal.getDocumentSerialNo(633, 0, "BP/"))
+        Assert.Equal("BP/0002/" & lsYear, loProposal.getDocumentSerialNo(633, 0, "XX/"))
         ' Past four digits the number is written in full.
         Exec("UPDATE Proposal_Config SET CurrentIncount = 12344 WHERE Type = 631 AND LocId = 63001")
         Assert.Equal("PNE/12345/" & lsYear, loProposal.getDocumentSerialNo(631, 63001))

@@ -28,7 +28,7 @@ Public Class UlcTests
         loHead.CaseNo = psCaseNo
         loHead.ResultDate = #3/15/2026#
         loHead.SurplusArea = pdSurplus
-        loHead.ULCUS84Details.Add(New ULCUS84DetailsCALRERA With {.Village = "Wakad", .SNoHNo = "12/1", .SurplusArea = "20"})
+        loHead.ULCUS84Details.Add(New ULCUS84DetailsCALRERA With {.Village = "Wakad", .SNoHNo = "12/1", .SurplusArea = "20", .GreenBelt = "45", .RoadWideng = "10", .ResrvArea = "60"})
         Return loHead
     End Function
 
@@ -51,11 +51,22 @@ Public Class UlcTests
 
         Dim loRead As NTULCTMC = Loaded(86001, 86101)
         Assert.Equal(loNew.ULCID, loRead.ULCID)
+        Assert.Equal("Ram", loRead.OwnerName)
+        Assert.Equal(NTULCTMC.enDocumentType.Extract712, loRead.DocumentType)
         Assert.Equal("ULC/84/1", OrderOf(loRead).OrderNo)
         Dim loHead As ULCUS84HeadCALRERA = CType(OrderOf(loRead).ULCUS84(0), ULCUS84HeadCALRERA)
         Assert.Equal("C-1", loHead.CaseNo)
         Assert.Equal(#3/15/2026#, loHead.ResultDate)
         Assert.Equal({"Wakad"}, loHead.ULCUS84Details.Cast(Of ULCUS84DetailsCALRERA)().Select(Function(d) d.Village).ToArray())
+
+        ' One detail row saved with its own Update.
+        Dim loDetail As ULCUS84DetailsCALRERA = CType(loHead.ULCUS84Details(0), ULCUS84DetailsCALRERA)
+        loDetail.GreenBelt = "48"
+        loDetail.RoadWideng = "12"
+        loDetail.ResrvArea = "65"
+        loDetail.Update()
+        Dim loDetailAgain As ULCUS84DetailsCALRERA = CType(New ULCUS84DetailsCALRERA().getUS84Details(loHead.ULCUS84ID)(0), ULCUS84DetailsCALRERA)
+        Assert.Equal({"48", "12", "65", "Wakad"}, {loDetailAgain.GreenBelt, loDetailAgain.RoadWideng, loDetailAgain.ResrvArea, loDetailAgain.Village})
 
         loRead.OwnerName = "Ram K"
         OrderOf(loRead).OrderNo = "ULC/84/2"
@@ -63,6 +74,7 @@ Public Class UlcTests
         loHead.ULCUS84Details = New ArrayList From {New ULCUS84DetailsCALRERA With {.Village = "Hinjewadi"}, New ULCUS84DetailsCALRERA With {.Village = "Marunji"}}
         loRead.Create()
         Dim loAgain As NTULCTMC = Loaded(86001, 86101)
+        Assert.Equal(NTULCTMC.enDocumentType.Extract712, loAgain.DocumentType)
         Assert.Equal("ULC/84/2", OrderOf(loAgain).OrderNo)
         Dim loHeadAgain As ULCUS84HeadCALRERA = CType(OrderOf(loAgain).ULCUS84(0), ULCUS84HeadCALRERA)
         Assert.Equal("C-2", loHeadAgain.CaseNo)
@@ -88,10 +100,10 @@ Public Class UlcTests
         Assert.Equal(2, loDetail.Exemptions)
         Assert.Equal(33.5, loDetail.Area)
 
-        loDetail.Exemptions = 3
+        loDetail.Area = 40.25
         loRead.UpDate()
         Dim loAgain As NTULCTMC = Loaded(86002, 86102)
-        Assert.Equal(3, CType(OrderOf(loAgain).ULCUS19(0), ULCUS19DetailCALRERA).Exemptions)
+        Assert.Equal(40.25, CType(OrderOf(loAgain).ULCUS19(0), ULCUS19DetailCALRERA).Area)
 
         loAgain.Delete()
         Assert.Equal(0, Rows("SELECT * FROM NT_US19Detail WHERE ULCOrderID = " & loDetail.ULCOrderID).Count)
