@@ -111,10 +111,13 @@ Public Class CALRERABudgetChallanDetails
             If plParentID <> -1 Then lsSql = lsSql & " AND A.ParentID = " & plParentID
 
             If Len(Trim(SortOrder)) > 0 Then
-                If (Orderby = System.Windows.Forms.SortOrder.Ascending) Then
-                    ' The direction is added after the whole list, so it only affects the last
-                    ' column. For example, "BudgetHead, SortID" with Descending orders by
-                    ' BudgetHead ascending and SortID descending.
+                ' The direction is added after the whole list, so it only affects the last
+                ' column. For example, "BudgetHead, SortID" with Descending orders by
+                ' BudgetHead ascending and SortID descending. A last column that carries its own
+                ' direction keeps it.
+                If Regex.IsMatch(SortOrder, "\s(ASC|DESC)\s*$", RegexOptions.IgnoreCase) Then
+                    lsSql = lsSql & " order by " & SortOrder
+                ElseIf (Orderby = System.Windows.Forms.SortOrder.Ascending) Then
                     lsSql = lsSql & " order by " & SortOrder & " ASC "
                 Else
                     lsSql = lsSql & " order by " & SortOrder & " DESC "
@@ -242,7 +245,9 @@ Public Class CALRERABudgetChallanDetails
             If plParentID <> -1 Then lsSql = lsSql & " AND A.ParentID = " & plParentID
 
             If Len(Trim(SortOrder)) > 0 Then
-                If (Orderby = System.Windows.Forms.SortOrder.Ascending) Then
+                If Regex.IsMatch(SortOrder, "\s(ASC|DESC)\s*$", RegexOptions.IgnoreCase) Then
+                    lsSql = lsSql & " order by " & SortOrder
+                ElseIf (Orderby = System.Windows.Forms.SortOrder.Ascending) Then
                     lsSql = lsSql & " order by " & SortOrder & " ASC "
                 Else
                     lsSql = lsSql & " order by " & SortOrder & " DESC "

@@ -130,11 +130,12 @@ Public Class CALRERABuildingDetails
 			End If
 			Call clsDataAccessFunctions.CommitTrans(lblnIsTransOn, "TCDataSource")
 		Catch ex As Exception
-			' Errors are rolled back and logged but not rethrown, so the caller gets no signal
-			' that the row was not saved.
+			' Errors are rolled back, logged and rethrown, so the caller knows the row was not
+			' saved.
 			Call clsDataAccessFunctions.RollBackTrans(lblnIsTransOn, "TCDataSource")
 			Call clsFunctions.ErrorLog(Today(), _
 				"RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERABuildingDetails", "Save", ex.Message)
+			Throw
 		Finally
 
 		End Try
@@ -156,6 +157,7 @@ Public Class CALRERABuildingDetails
 		Catch ex As Exception
 			Call clsFunctions.ErrorLog(Today(), _
 				"RALNETEC.BPAMS.FormTemplates.CALRERA", "GetBuildingDetails", "Save", ex.Message)
+			Throw
 		Finally
 			ldtData = Nothing
 		End Try

@@ -146,7 +146,7 @@ Public Class CALRERABuildingHead
 						& clsFunctions.GetQuote(Me.AreaZone, False) & "," _
 						& Me.NoOfBuldings & "," _
 						& Me.IsViciAerodromes & "," _
-						& Me.DistanceFromAerodromes & "," _
+						& Me.DistanceFromAerodromes.ToString(Globalization.CultureInfo.InvariantCulture) & "," _
 						& Me.IsViciBibiKaMaqbara & ")"
 				llRetID = clsDataAccessFunctions.AddData(lsSQL, "BPTMC_BuildingHead", "TCDataSource")
 				Me.BuildingHeadID = llRetID
@@ -157,7 +157,7 @@ Public Class CALRERABuildingHead
 				& ", AreaZone =" & clsFunctions.GetQuote(Me.AreaZone, False) _
 				& ", NoOfBuldings =" & Me.NoOfBuldings _
 				& ", IsViciAerodromes =" & Me.IsViciAerodromes _
-				& ", DistanceFromAerodromes =" & Me.DistanceFromAerodromes _
+				& ", DistanceFromAerodromes =" & Me.DistanceFromAerodromes.ToString(Globalization.CultureInfo.InvariantCulture) _
 				& ", IsViciBibiKaMaqbara =" & Me.IsViciBibiKaMaqbara _
 				& "  WHERE BuildingHeadID =" & Me.BuildingHeadID
 				clsDataAccessFunctions.UpdateData(lsSQL, "TCDataSource")
@@ -168,8 +168,11 @@ Public Class CALRERABuildingHead
 			Call clsDataAccessFunctions.CommitTrans(lblnIsTransOn, "TCDataSource")
 		Catch ex As Exception
 			Call clsDataAccessFunctions.RollBackTrans(lblnIsTransOn, "TCDataSource")
+			' A header inserted by this call was rolled back with it, so its ID is dropped.
+			If llRetID > 0 Then Me.BuildingHeadID = 0
 			Call clsFunctions.ErrorLog(Today(), _
 				"RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERABuildingHead", "Save", ex.Message)
+			Throw
 		Finally
 
 		End Try
@@ -186,8 +189,8 @@ Public Class CALRERABuildingHead
 				" WHERE BuildingHeadID = " & Me.BuildingHeadID
 		Call clsDataAccessFunctions.DeleteData(lsSQL, "TCDataSource")
 		Dim lcBuildingDetails As CALRERABuildingDetails
-		' Each detail's Save logs its own errors without raising, so a failing row neither
-		' stops this loop nor skips the header's commit.
+		' Each detail's Save logs and rethrows its errors, so a failing row stops this loop and
+		' the header's Save rolls back.
 		For Each lcBuildingDetails In mAlBuildingDetails
 			lcBuildingDetails.BuildingHeadID = Me.BuildingHeadID
 			lcBuildingDetails.BuildingID = 0
@@ -202,10 +205,10 @@ Public Class CALRERABuildingHead
 		Dim lcBuildingDetails As CALRERABuildingDetails
 		Try
 			' Returns one row per detail row, each repeating the header columns. A header with
-			' no detail rows returns nothing and is not loaded.
-			lsSQL = " SELECT BPTMC_BuildingDetails.*, BLDGHead.* " _
-			& " FROM BPTMC_BuildingDetails " _
-			& " Left Outer join BPTMC_BuildingHead BLDGHead on BLDGHead.BuildingHeadID = BPTMC_BuildingDetails.BuildingHeadID " _
+			' no detail rows returns one row whose detail columns are empty.
+			lsSQL = " SELECT BLDGHead.*, BPTMC_BuildingDetails.* " _
+			& " FROM BPTMC_BuildingHead BLDGHead " _
+			& " Left Outer join BPTMC_BuildingDetails on BLDGHead.BuildingHeadID = BPTMC_BuildingDetails.BuildingHeadID " _
 			& " WHERE ProposalID = " & piProposalID
 
 			ldtData = clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource").Tables(0)
@@ -214,6 +217,7 @@ Public Class CALRERABuildingHead
 			End If
 			' The list is not cleared first, so calling this twice adds every detail again.
 			For Each lrRow In ldtData.Rows
+				If IsDBNull(lrRow("BuildingID")) Then Exit For
 				lcBuildingDetails = New CALRERABuildingDetails
 				lcBuildingDetails.FillData(lrRow)
 				mAlBuildingDetails.Add(lcBuildingDetails)
@@ -222,6 +226,7 @@ Public Class CALRERABuildingHead
 		Catch ex As Exception
 			Call clsFunctions.ErrorLog(Today(), _
 				"RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERABuildingHead", "GetBuildingHead", ex.Message)
+			Throw
 		Finally
 			ldtData = Nothing
 		End Try

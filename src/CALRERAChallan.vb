@@ -230,6 +230,7 @@ Public Class CALRERAChallan
         Catch oExc As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAChallan", "CreateCALRERAChallan", oExc.Message)
             RollBackTrans(lbErrFlag, "TCDataSource")
+            Throw oExc
         Finally
 
         End Try
@@ -334,6 +335,8 @@ Public Class CALRERAChallan
             End If
 
             loDs = GetData(lsSql.ToString, "", Nothing, "TCDataSource")
+            ' With no matching challan the empty set is returned and the object is left as it was.
+            If loDs.Tables(0).Rows.Count = 0 Then Return loDs
             Ini_CALRERAChallan(loDs.Tables(0).Rows(0))
             getBudgetDetails()
 
@@ -341,7 +344,7 @@ Public Class CALRERAChallan
 
         Catch oExc As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAChallan", "GetChallanRecord", oExc.Message)
-
+            Throw oExc
         Finally
 
         End Try
@@ -387,6 +390,7 @@ Public Class CALRERAChallan
         Catch oExc As Exception
             RollBackTrans(lbErrFlag, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAChallan", "updateCALRERAChallanWithNoTransaction", oExc.Message)
+            Throw oExc
         Finally
 
         End Try

@@ -306,7 +306,7 @@ Public Class CALRERAChargesCalculation
 
     ''' <summary>
     ''' Returns one DataSet with a table of ID, Description, Area, Rate and Amount, one row per fee
-    ''' head. Any exception makes it return Nothing.
+    ''' head. Any exception is logged and rethrown.
     ''' </summary>
     Public Function CalculateLORRETORCharges() As DataSet
         Dim ssql As String
@@ -398,6 +398,8 @@ Public Class CALRERAChargesCalculation
             oDataSet.Tables.Add(odtResult)
             Return oDataSet
         Catch ex As Exception
+            clsFunctions.ErrorLog(Today(), "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAChargesCalculation", "CalculateLORRETORCharges", ex.Message)
+            Throw
         Finally
             oBudgetMaster = Nothing
 

@@ -339,6 +339,7 @@ Public Class NT_PlotExtractDetails
         Catch Ex As Exception
             clsDataAccessFunctions.RollBackTrans(llTrans, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "NT_PlotExtractDetails", "Save", Ex.Message)
+            Throw
         Finally
 
         End Try
@@ -484,6 +485,7 @@ Public Class NT_PlotExtractHead
         Catch Ex As Exception
             clsDataAccessFunctions.RollBackTrans(llTrans, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "NT_PlotExtractHead", "Save", Ex.Message)
+            Throw
         Finally
 
         End Try

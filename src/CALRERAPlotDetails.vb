@@ -309,6 +309,7 @@ Public Class CALRERAPlotDetails
         Catch ex As Exception
             DataAccess.clsDataAccessFunctions.RollBackTrans(lbPlotDetail, "TCDataSource")
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAPlotDetails", "UpdatePlotDetails", ex.Message)
+            Throw
         Finally
         End Try
 
@@ -376,10 +377,12 @@ Public Class CALRERAPlotDetails
 
             ldswComment = DataAccess.clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource")
 
-            Ini_CALRERAPlotDetails(ldswComment.Tables(0).Rows(0))
+            ' With no stored row the object is left as it was, ProposalID 0 on a new one.
+            If ldswComment.Tables(0).Rows.Count <> 0 Then Ini_CALRERAPlotDetails(ldswComment.Tables(0).Rows(0))
 
         Catch ex As Exception
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAPlotDetails", "GetPlotDetailsRecord", ex.Message)
+            Throw
         Finally
         End Try
     End Function

@@ -93,7 +93,7 @@ Public Class CALRERAProposalAppendixA
     Private mdFstStreetPescribedWidth As Double = 0
     Private mdFstStreetExitingWidth As Double = 0
     Private mdHowManyTrees As Double = 0
-    Private mdNoOfTreesAffected As DockStyle = 0
+    Private mdNoOfTreesAffected As Double = 0
     Private msCaseTrack As String
     Private mlWardID As Long = 0
 
@@ -1510,7 +1510,7 @@ Public Class CALRERAProposalAppendixA
 
             ' The flag from BeginTrans is handed back to CommitTrans or RollBackTrans, so each of
             ' those calls must get this same flag.
-            llNewTran = BeginTrans("DataSource")
+            llNewTran = BeginTrans("TCDataSource")
             ' AddData returns the new ProposalID. The A2 insert below uses that ID as its key, so
             ' the two inserts must stay in this order.
             Me.ProposalID = AddData(lsSql.ToString, "BPPMC_TemplateProposals", "TCDataSource")
@@ -1567,14 +1567,14 @@ Public Class CALRERAProposalAppendixA
 
             ' The return value is not kept, because the A2 row is found by ProposalID.
             AddData(lsSql.ToString, "BPTMC_Proposal_AnnexureA2", "TCDataSource")
-            CommitTrans(llNewTran, "DataSource")
+            CommitTrans(llNewTran, "TCDataSource")
 
         Catch ex As Exception
-            ' Failures are only logged and the function returns nothing, so callers cannot tell
-            ' from the result whether the rows were written. ProposalID keeps whatever the first
-            ' insert returned even when a later step fails.
-            RollBackTrans(llNewTran, "DataSource")
+            ' Both inserts are rolled back and the error is logged and rethrown. ProposalID keeps
+            ' whatever the first insert returned even when a later step fails.
+            RollBackTrans(llNewTran, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CALRERAProposalAppendixA", "CreateProposalAnnexureA", ex.Message)
+            Throw
         Finally
             lsSql = Nothing
         End Try
@@ -1590,7 +1590,7 @@ Public Class CALRERAProposalAppendixA
     '''**************************************************************************
     Public Function getCALRERAProposalAppendixA(ByVal plFlag As Integer, ByVal ParamArray pvFlagValue() As Object)
         ' Loads both tables into this object, with plFlag and pvFlagValue choosing the A1 row.
-        ' Errors are logged and not passed on.
+        ' Errors are logged and rethrown.
         Dim lsSql As New System.Text.StringBuilder
         Dim ldsTemplate As New DataSet
         Try
@@ -1622,10 +1622,9 @@ Public Class CALRERAProposalAppendixA
             ldsTemplate = GetData(lsSql.ToString, , , "TCDataSource")
 
             ' Sets Me.ProposalID from the found row, and the A2 query below filters on it, so this
-            ' load must run first. If no row matches, Rows(0) throws, the error is only logged,
-            ' and the object keeps its earlier values. If several rows match, only the first one
-            ' is loaded.
-            Call Me.Ini_LORRETORProposal_A1(ldsTemplate.Tables(0).Rows(0))
+            ' load must run first. If no row matches, the object keeps its earlier values,
+            ' ProposalID 0 on a new one. If several rows match, only the first one is loaded.
+            If ldsTemplate.Tables(0).Rows.Count <> 0 Then Call Me.Ini_LORRETORProposal_A1(ldsTemplate.Tables(0).Rows(0))
 
             lsSql = New System.Text.StringBuilder
             lsSql.Append(" select  ProposalID, ProposalPlintArea,") _
@@ -1655,11 +1654,12 @@ Public Class CALRERAProposalAppendixA
                      .Append(" Where ProposalID = ").Append(Me.ProposalID)
 
             ldsTemplate = GetData(lsSql.ToString, , , "TCDataSource")
-            ' If A1 loaded but no A2 row exists, Rows(0) throws here. The object then holds this
-            ' proposal's A1 fields beside A2 fields left over from before.
-            Call Me.Ini_LORRETORProposal_A2(ldsTemplate.Tables(0).Rows(0))
+            ' If A1 loaded but no A2 row exists, the object holds this proposal's A1 fields
+            ' beside A2 fields left over from before.
+            If ldsTemplate.Tables(0).Rows.Count <> 0 Then Call Me.Ini_LORRETORProposal_A2(ldsTemplate.Tables(0).Rows(0))
         Catch ex As Exception
             ErrorLog(Today, "CALRERAFormTemplates", "CALRERAProposalAppendixA ", "getCALRERAProposalAppendixA", ex.Message)
+            Throw
         Finally
             lsSql = Nothing
             ldsTemplate = Nothing
@@ -1945,8 +1945,8 @@ Public Class CALRERAProposalAppendixA
             ' ActionID is not in this SET list; it changes only through UpdateProposalActionID.
             lsSql.Append(" WHERE ProposalID  = ").Append(mlProposalID)
             ' Both updates run between BeginTrans and CommitTrans. An error in either one goes to
-            ' RollBackTrans with the same flag, then is only logged.
-            llNewTrans = BeginTrans("DataSource")
+            ' RollBackTrans with the same flag, then is logged and rethrown.
+            llNewTrans = BeginTrans("TCDataSource")
             UpdateData(lsSql.ToString, "TCDataSource")
             lsSql = New System.Text.StringBuilder
             lsSql.Append("UPDATE BPTMC_Proposal_AnnexureA2 SET ") _
@@ -2019,11 +2019,12 @@ Public Class CALRERAProposalAppendixA
 
             lsSql.Append(" WHERE ProposalID  = ").Append(mlProposalID)
             UpdateData(lsSql.ToString, "TCDataSource")
-            CommitTrans(llNewTrans, "DataSource")
+            CommitTrans(llNewTrans, "TCDataSource")
 
         Catch ex As Exception
-            RollBackTrans(llNewTrans, "DataSource")
+            RollBackTrans(llNewTrans, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CALRERAProposalAppendixA", "updateProposalAnnexureA", ex.Message)
+            Throw
         Finally
 
         End Try

@@ -815,6 +815,7 @@ Public Class CALRERAProposalAppendixB
                         "CALRERAProposalAppendixB", _
                         "CreateProposalAnnexureB", _
                         oException.Message)
+            Throw oException
         Finally
             sSql = Nothing
         End Try
@@ -900,7 +901,8 @@ Public Class CALRERAProposalAppendixB
             'Get the data
             dsData = clsDataAccessFunctions.GetData(sSql.ToString, "", Nothing, "TCDataSource")
 
-            Ini_LORRETORProposal_B(dsData.Tables(0).Rows(0))
+            ' With no stored row the object is left as it was, ProposalID 0 on a new one.
+            If dsData.Tables(0).Rows.Count <> 0 Then Ini_LORRETORProposal_B(dsData.Tables(0).Rows(0))
 
         Catch oException As Exception
             clsFunctions.ErrorLog(Today, _
@@ -908,6 +910,7 @@ Public Class CALRERAProposalAppendixB
                     "CALRERAProposalAppendixB ", _
                     "getCALRERAProposalAppendixB", _
                     oException.Message)
+            Throw oException
         Finally
             sSql = Nothing
             dsData = Nothing
@@ -1130,6 +1133,7 @@ Public Class CALRERAProposalAppendixB
                         "CALRERAProposalAppendixB", _
                         "updateProposalAnnexureB", _
                         oException.Message)
+            Throw oException
         Finally
 
         End Try

@@ -183,6 +183,7 @@ Public Class CALRERAReconcilChallan
             Return Ds
         Catch EX As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CALRERAReconcilChallan", "getReconcilationChallanByID", EX.Message)
+            Throw (EX)
         End Try
     End Function
     Friend Sub Ini_ReconcilChallan(ByVal pyDataRow As DataRow)
@@ -229,6 +230,8 @@ Public Class CALRERAReconcilChallan
             dsTemp = clsDataAccessFunctions.GetData(Sql, , , "TCDataSource")
             Return dsTemp
         Catch ex As Exception
+            clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CALRERAReconcilChallan", "GetReconciliationChallan", ex.Message)
+            Throw (ex)
         Finally
 
         End Try

@@ -193,9 +193,11 @@ Public Class CALRERASanctionDetails
 
             objDS = clsDataAccessFunctions.GetData(strSQL, , , "TCDataSource")
 
-            Call Ini_CALRERASanctionDetails(objDS.Tables(0).Rows(0))
+            ' With no stored row the object is left as it was, ProposalID 0 on a new one.
+            If objDS.Tables(0).Rows.Count <> 0 Then Call Ini_CALRERASanctionDetails(objDS.Tables(0).Rows(0))
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERASanctionDetails", "GetSanctionDetailsRecord", ex.Message)
+            Throw
         Finally
 
         End Try
@@ -255,6 +257,7 @@ Public Class CALRERASanctionDetails
         Catch ex As Exception
             clsDataAccessFunctions.RollBackTrans(blnIsTransPending, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERASanctionDetails", "UpdateSanctionDetails", ex.Message)
+            Throw
         Finally
         End Try
     End Function

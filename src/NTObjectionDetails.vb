@@ -50,6 +50,7 @@ Public Class NTObjectionDetails
         Catch ex As Exception
             Create = -1
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTObjectionDetails", "Create", ex.Message)
+            Throw ex
         Finally
             lsSQL = Nothing
         End Try
@@ -99,6 +100,7 @@ Public Class NTObjectionDetails
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTObjectionDetails", "getObjectionDetails", ex.Message)
+            Throw ex
         End Try
     End Function
     Friend Sub Ini_NTObjectionDetails(ByVal pyDataRow As DataRow, ByVal ayObjectionDetails As NTObjectionDetails)
@@ -120,6 +122,7 @@ Public Class NTObjectionDetails
             Return clsDataAccessFunctions.GetData(lsSQL, , Nothing, "TCDataSource")
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTObjectionDetails", "GetObjectionMaster", ex.Message)
+            Throw ex
         Finally
         End Try
     End Function

@@ -46,7 +46,7 @@ Public Class NTObjectionHead
         Dim lsSQL As New StringBuilder
 
         Try
-            trns = clsDataAccessFunctions.BeginTrans("DataSource")
+            trns = clsDataAccessFunctions.BeginTrans("TCDataSource")
 
             lsSQL.Append(" Insert Into NT_ObjectionHead ")
             lsSQL.Append("( ProposalID,ObjectionDate,CreatedByID ) ")
@@ -58,10 +58,10 @@ Public Class NTObjectionHead
             ObjHeadID = clsDataAccessFunctions.AddData(lsSQL.ToString, "NT_ObjectionHead", "TCDataSource")
             createObjectionDetails()
 
-            clsDataAccessFunctions.CommitTrans(trns, "DataSource")
+            clsDataAccessFunctions.CommitTrans(trns, "TCDataSource")
 
         Catch ex As Exception
-            clsDataAccessFunctions.RollBackTrans(trns, "DataSource")
+            clsDataAccessFunctions.RollBackTrans(trns, "TCDataSource")
             Create = -1
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTObjectionHead", "Create", ex.Message)
             Throw (ex)
@@ -89,13 +89,15 @@ Public Class NTObjectionHead
                 lobjNTObjectionDetails.Create()
             Next
         Catch ex As Exception
-
+            Throw (ex)
         End Try
     End Function
 
     Public Function Update()
+        Dim trns As Boolean
         Dim lsSQL As New StringBuilder
         Try
+            trns = clsDataAccessFunctions.BeginTrans("TCDataSource")
             lsSQL.Append(" UPDate NT_ObjectionHead set  ")
             lsSQL.Append(" ObjHeadID = ").Append(ObjHeadID)
             lsSQL.Append(",").Append("ProposalID = ").Append(ProposalID).Append(",").Append("ObjectionDate = ").Append(clsFunctions.GetQuote(ObjectionDate)).Append(",").Append("CreatedByID = ").Append(CreatedByID)
@@ -103,7 +105,9 @@ Public Class NTObjectionHead
 
             clsDataAccessFunctions.UpdateData(lsSQL.ToString, "TCDataSource")
             updateObjectionDetails()
+            clsDataAccessFunctions.CommitTrans(trns, "TCDataSource")
         Catch ex As Exception
+            clsDataAccessFunctions.RollBackTrans(trns, "TCDataSource")
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTObjectionHead", "Update", ex.Message)
             Throw (ex)
         Finally
@@ -122,7 +126,7 @@ Public Class NTObjectionHead
                 lobjNTObjectionDetails.Create()
             Next
         Catch ex As Exception
-
+            Throw (ex)
         End Try
     End Function
     Public Function getNTObjectionHead(Optional ByVal plObjHeadID As Int64 = -1, Optional ByVal plProposalID As Int64 = -1)
@@ -141,7 +145,8 @@ Public Class NTObjectionHead
             End If
             getNTObjectionDetails()
         Catch ex As Exception
-            clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS20a1", "getUS20a1Head", ex.Message)
+            clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTObjectionHead", "getNTObjectionHead", ex.Message)
+            Throw (ex)
         End Try
     End Function
     Friend Sub Ini_NTObjectionHead(ByVal pyDataRow As DataRow)

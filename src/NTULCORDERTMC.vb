@@ -122,7 +122,7 @@ Public Class NTULCORDERTMC
             lsSQL.Append(" Values (").Append(mlULCID & ", ").Append(miUnderSection & ", ").Append(clsFunctions.GetQuote(msOrderNo) & ", ")
             lsSQL.Append(clsFunctions.GetQuote(msRemarks) & ", ").Append(miBICheck & "," & ULDDATAVerified & ")")
             ULCOrderID = clsDataAccessFunctions.AddData(lsSQL.ToString, "NT_ULCOrder", "TCDataSource")
-            Return mlULCID
+            Return ULCOrderID
         Catch ex As Exception
             CreateWithNoTransaction = -1
             mlULCID = -1
@@ -134,7 +134,7 @@ Public Class NTULCORDERTMC
     End Function
 
     Public Function create()
-        CreateWithNoTransaction()
+        create = CreateWithNoTransaction()
         Select Case UnderSection
             Case ULCUnderSection.US84Order
                 CreateUS84Details()
@@ -186,8 +186,9 @@ Public Class NTULCORDERTMC
             End If
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULCTMC", "GetULCOrderByID", ex.Message)
+            Throw (ex)
         Finally
-            lds.Dispose()
+            If lds IsNot Nothing Then lds.Dispose()
             lds = Nothing
             lsSQL = Nothing
         End Try
@@ -280,14 +281,18 @@ Public Class NTULCORDERTMC
 
     Private Function deleteUS19()
         Dim lobjULCUS19Details As New ULCUS19DetailCALRERA
-        lobjULCUS19Details = ULCUS19(0) 'always one Record
-        lobjULCUS19Details.Delete()
+        If ULCUS19.Count <> 0 Then
+            lobjULCUS19Details = ULCUS19(0) 'always one Record
+            lobjULCUS19Details.Delete()
+        End If
     End Function
 
     Private Function deleteUS84()
         Dim lobjULCUS84Details As New ULCUS84HeadCALRERA
-        lobjULCUS84Details = ULCUS84(0) 'always one Record
-        lobjULCUS84Details.Delete()
+        If ULCUS84.Count <> 0 Then
+            lobjULCUS84Details = ULCUS84(0) 'always one Record
+            lobjULCUS84Details.Delete()
+        End If
     End Function
 
     Public Function getULCORDERList(ByVal plULCID As Int64) As DataSet
@@ -299,6 +304,7 @@ Public Class NTULCORDERTMC
             Return clsDataAccessFunctions.GetData(lsSQL.ToString, , Nothing, "TCDataSource")
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULCNOC", "getULCNOCList", ex.Message)
+            Throw (ex)
         Finally
             lsSQL = Nothing
         End Try

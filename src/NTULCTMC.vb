@@ -135,24 +135,25 @@ Public Class NTULCTMC
 #Region "Functions"
     ''' <summary>
     ''' A positive ULCID means the row already exists and is updated; zero or less inserts a new
-    ''' row. Errors are logged and rolled back here, not raised.
+    ''' row. Errors are rolled back, logged and rethrown.
     ''' </summary>
     Public Function Create()
 
         Dim lbTrans As Boolean
         Try
-            lbTrans = BeginTrans("DataSource")
+            lbTrans = BeginTrans("TCDataSource")
             Dim obj As New NTULCTMC
             If ULCID > 0 Then
                 UpdateWithNoTransaction()
             Else
                 CreateWithNoTransaction()
             End If
-            CommitTrans(lbTrans, "DataSource")
+            CommitTrans(lbTrans, "TCDataSource")
 
         Catch ex As Exception
-            RollBackTrans(lbTrans, "DataSource")
+            RollBackTrans(lbTrans, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULC", "Create", ex.Message)
+            Throw ex
         Finally
         End Try
 
@@ -250,8 +251,9 @@ Public Class NTULCTMC
 
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULC", "GetULCList", ex.Message)
+            Throw ex
         Finally
-            pyDS.Dispose()
+            If pyDS IsNot Nothing Then pyDS.Dispose()
             pyDS = Nothing
             lsSQL = Nothing
         End Try
@@ -500,8 +502,11 @@ Public Class NTULCTMC
     Public Function DeleteULCByID(ByVal plProposalID As Long, Optional ByVal plExtractDetailID As Long = -1, Optional ByVal piDocumentType As Integer = -1) As Boolean
         Dim lsSQL As New StringBuilder
         Try
-            ' Every NT_ULC row of the proposal is removed, and only that table is touched.
+            ' The NT_ULC rows of the proposal are removed, narrowed to the extract and the
+            ' document type where they are given; only that table is touched.
             lsSQL.Append(" DELETE FROM NT_ULC WHERE ProposalID =  ").Append(plProposalID)
+            If plExtractDetailID <> -1 Then lsSQL.Append(" AND ExtractDetailID = ").Append(plExtractDetailID)
+            If piDocumentType <> -1 Then lsSQL.Append(" AND DocumentType = ").Append(piDocumentType)
             DeleteULCByID = DeleteData(lsSQL.ToString)
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULC", "DeleteULCByID", ex.Message)

@@ -72,8 +72,7 @@ Public Class NT_Objections
                         CheckConditions_7_12_Objection(plProposalID)
                         CheckConditions_PRC_Objection(plProposalID, plCheckDate)
 
-                        ' Filters by proposal and creator but not by head, so objections from
-                        ' earlier runs for the same pair are returned too.
+                        ' Returns the objections of the head written by this run.
                         strQuery = "SELECT NT_ObjectionDetails.Remarks, " _
                                         & "NT_ObjectionMaster.ObjectionDesciption, " _
                                         & "NT_Document_Master.DocumentName " _
@@ -85,7 +84,8 @@ Public Class NT_Objections
                                         & "INNER JOIN NT_Document_Master " _
                                         & "ON NT_ObjectionMaster.DocumentID = NT_Document_Master.DocumentID " _
                                         & "WHERE NT_ObjectionHead.CreatedByID = " & plCreatedByID & " " _
-                                        & "AND NT_ObjectionHead.ProposalID = " & plProposalID
+                                        & "AND NT_ObjectionHead.ProposalID = " & plProposalID & " " _
+                                        & "AND NT_ObjectionHead.ObjHeadID = " & mlObjectionHeadID
 
                         Dim ayDS As DataSet = GetData(strQuery, "", Nothing, "TCDataSource")
                         Return ayDS
@@ -136,13 +136,13 @@ Public Class NT_Objections
     Private Sub CheckConditions_ExtractDetails_DATE(ByVal plProposalID As Long _
                     , ByVal plCheckDate As Date)
 
-        ' Counts extracts whose UtaraDate plus six months is later than the check date. An extract
-        ' dated two months before the check date gives a date four months after it, so it is
-        ' counted.
+        ' Counts extracts whose UtaraDate plus six months is earlier than the check date. An
+        ' extract dated eight months before the check date gives a date two months before it, so
+        ' it is counted.
         strQuery = "SELECT ISNULL(COUNT(UtaraDate), 0) AS [InvalidUtaraDateCount] " _
             & "FROM NT_ExtractDetails " _
             & "WHERE ProposalID = " & plProposalID _
-            & " AND DATEADD(mm, 6, UtaraDate) > " & GetQuote(Format(plCheckDate, "dd-MMM-yyyy"))
+            & " AND DATEADD(mm, 6, UtaraDate) < " & GetQuote(Format(plCheckDate, "dd-MMM-yyyy"))
 
         ayDataTable = GetData(strQuery, "", Nothing, "TCDataSource").Tables(0)
 
@@ -168,7 +168,7 @@ Public Class NT_Objections
         strQuery = "SELECT ISNULL(COUNT(CardDate), 0) AS [InvalidCardDateCount] " _
             & "FROM NT_PropCardDetails " _
             & "WHERE ProposalID = " & plProposalID _
-            & " AND DATEADD(mm, 6, CardDate) > " & GetQuote(Format(plCheckDate, "dd-MMM-yyyy"))
+            & " AND DATEADD(mm, 6, CardDate) < " & GetQuote(Format(plCheckDate, "dd-MMM-yyyy"))
 
         ayDataTable = GetData(strQuery, "", Nothing, "TCDataSource").Tables(0)
 

@@ -34,7 +34,7 @@ Public Class ULCUS19DetailCALRERA
 
         Dim sbSql As New System.Text.StringBuilder
         Try
-            sbSql.Append("Insert Into NT_US19Detail ").Append("(ULCOrderID, Exemptions, ").Append("Area )  ").Append(" Values (").Append(CStr(mlULCOrderID) + ", ").Append(CStr(miExemptions) + ", ").Append(CStr(mdArea) + ")")
+            sbSql.Append("Insert Into NT_US19Detail ").Append("(ULCOrderID, Exemptions, ").Append("Area )  ").Append(" Values (").Append(CStr(mlULCOrderID) + ", ").Append(CStr(miExemptions) + ", ").Append(mdArea.ToString(Globalization.CultureInfo.InvariantCulture) + ")")
             clsDataAccessFunctions.AddData(sbSql.ToString, "NT_US19Detail", "TCDataSource")
             Return ULCOrderID
 
@@ -70,8 +70,9 @@ Public Class ULCUS19DetailCALRERA
         Catch ex As Exception
 
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "NTULC", "GetULCList", ex.Message)
+            Throw (ex)
         Finally
-            ds.Dispose()
+            If ds IsNot Nothing Then ds.Dispose()
             ds = Nothing
             SqlStr = Nothing
         End Try
@@ -92,7 +93,7 @@ Public Class ULCUS19DetailCALRERA
             SqlStr.Append(" UPDate NT_US19Detail set  ")
             SqlStr.Append(" ULCOrderID = ").Append(ULCOrderID)
             SqlStr.Append(",").Append(" Exemptions = ").Append(Exemptions)
-            SqlStr.Append(",").Append(" Area = ").Append(Area)
+            SqlStr.Append(",").Append(" Area = ").Append(Area.ToString(Globalization.CultureInfo.InvariantCulture))
             SqlStr.Append(" where ULCOrderID = ").Append(ULCOrderID)
             clsDataAccessFunctions.UpdateData(SqlStr.ToString, "TCDataSource")
         Catch ex As Exception

@@ -234,9 +234,11 @@ Public Class ULCUS20a1
     ''' need the new key.
     ''' </summary>
     Public Function Create()
+        Dim lbTrans As Boolean
         Dim lsSql As New StringBuilder
 
         Try
+            lbTrans = BeginTrans("TCDataSource")
             lsSQL.Append(" Insert Into NT_ULCUnderSection20a1 ") _
                .Append("(ULCOrderID,TypeOfScheme,IsUS84AmgSubmitted,US84AmgDetails,InwardNo,ApplicationDate,Village,SurveyNo,") _
                .Append(" TotalSurplusArea,LandDetained,LandUnderScheme,AreaReservation,LandHandedOver,ExemptedArea,OpenSpace,NetArea,IsHandedFree,BuildUpAreaSold )") _
@@ -264,8 +266,9 @@ Public Class ULCUS20a1
             ' createUS20TableScheme runs, or the children would be saved with ULCUS20a1ID 0.
             ULCUS20a1ID = clsDataAccessFunctions.AddData(lsSQL.ToString, "NT_ULCUnderSection20a1", "TCDataSource")
             createUS20TableScheme()
-
+            CommitTrans(lbTrans, "TCDataSource")
         Catch loExp As Exception
+            RollBackTrans(lbTrans, "TCDataSource")
             Create = -1
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS20a1", "Create", loExp.Message)
             Throw (loExp)
@@ -282,7 +285,7 @@ Public Class ULCUS20a1
                 lobjUS20Table.Create()
             Next
         Catch ex As Exception
-
+            Throw (ex)
         End Try
     End Function
     ''' <summary>
@@ -290,9 +293,11 @@ Public Class ULCUS20a1
     ''' rows.
     ''' </summary>
     Public Function Update()
+        Dim lbTrans As Boolean
         Dim lsSql As New StringBuilder
 
         Try
+            lbTrans = BeginTrans("TCDataSource")
             lsSQL.Append(" UPDate NT_ULCUnderSection20a1 set  ").Append(" ULCOrderID = ").Append(ULCOrderID)
 
             lsSQL.Append(",").Append("TypeOfScheme = ").Append(TypeOfScheme)
@@ -317,7 +322,9 @@ Public Class ULCUS20a1
             lsSQL.Append(" where ULCUS20a1ID = ").Append(ULCUS20a1ID)
             clsDataAccessFunctions.UpdateData(lsSQL.ToString, "TCDataSource")
             updateUS20aTableScheme()
+            CommitTrans(lbTrans, "TCDataSource")
         Catch loExp As Exception
+            RollBackTrans(lbTrans, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS20a1", "Update", loExp.Message)
             Throw (loExp)
         Finally
@@ -343,7 +350,7 @@ Public Class ULCUS20a1
             Next
 
         Catch ex As Exception
-
+            Throw (ex)
         End Try
     End Function
     ''' <summary>
@@ -372,13 +379,14 @@ Public Class ULCUS20a1
             getULCUS20aTableScheme()
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS20a1", "getUS20a1Head", ex.Message)
+            Throw (ex)
         End Try
 
     End Function
 
     ''' <summary>
-    ''' A DBNull in any column makes CType throw. getUS20a1Head logs that error, and the fields read
-    ''' before the bad column stay set.
+    ''' A DBNull in any column makes CType throw. getUS20a1Head logs and rethrows that error, and the
+    ''' fields read before the bad column stay set.
     ''' </summary>
     Friend Sub Ini_NTULCUS20a1(ByVal pyDataRow As DataRow)
         ULCUS20a1ID = CType(pyDataRow.Item("ULCUS20a1ID"), Long)
@@ -404,8 +412,7 @@ Public Class ULCUS20a1
 
     Public Function getULCUS20aTableScheme()
         Dim lobjUS20TableScheme As New ULCUS20a1TableScheme
-        ' The list is replaced by the query result. A failed query returns Nothing, which then
-        ' becomes the list.
+        ' The list is replaced by the query result. A failed query raises its error instead.
         marrULCUS20aTableScheme = CType(lobjUS20TableScheme.getUS20aTableSchemeDetails(ULCUS20a1ID), ArrayList)
 
     End Function

@@ -96,7 +96,7 @@ Public Class ULCUS20a1TableScheme
     ''' <summary>
     ''' Returns an ArrayList of ULCUS20a1TableScheme, or the raw DataSet when ReturnDs is True. Only
     ''' the DataSet also carries TSDesc. If no rows match, the list is empty. On error, it logs and
-    ''' returns Nothing.
+    ''' rethrows.
     ''' </summary>
     Public Function getUS20aTableSchemeDetails(ByVal plULCUS20a1ID As Long, Optional ByVal ReturnDs As Boolean = False)
         Dim lsSql As New StringBuilder
@@ -122,6 +122,7 @@ Public Class ULCUS20a1TableScheme
             getUS20aTableSchemeDetails = larrULCUS20aTable
         Catch loExp As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS20a1TableScheme", "getUS20aTableSchemeDetails", loExp.Message)
+            Throw (loExp)
         End Try
     End Function
     ''' <summary>

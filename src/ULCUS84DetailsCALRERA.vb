@@ -188,7 +188,7 @@ Public Class ULCUS84DetailsCALRERA
 		Try
 
 			strBuilder.Append(" Insert Into NT_ULCUnderSec84Details ").Append("(ULCUS84ID,Village,Taluka,SNoHNo,TotalArea,ResrvType,").Append(" ResArea,GreenBelt,RoadWideng,ResrvArea,NetDvpArea, ").Append(" UnDvpArea,OpenSpc,RecrArea,AreaRemained,SurplusArea ) ").Append(" Values (").Append(Me.ULCUS84ID).Append(",").Append(clsFunctions.GetQuote(Me.Village, False)).Append(",").Append(clsFunctions.GetQuote(Me.Taluka, False)).Append(",").Append(clsFunctions.GetQuote(Me.SNoHNo, False)).Append(",").Append(clsFunctions.GetQuote(Me.TotalArea, False)).Append(",").Append(clsFunctions.GetQuote(Me.ResrvType, False)).Append(",").Append(clsFunctions.GetQuote(Me.ResArea, False)).Append(",").Append(clsFunctions.GetQuote(Me.GreenBelt, False)).Append(",").Append(clsFunctions.GetQuote(Me.RoadWideng, False)).Append(",").Append(clsFunctions.GetQuote(Me.ResrvArea, False)).Append(",").Append(clsFunctions.GetQuote(Me.NetDvpArea, False)).Append(",").Append(clsFunctions.GetQuote(Me.UnDvpArea, False)).Append(",").Append(clsFunctions.GetQuote(Me.OpenSpc, False)).Append(",").Append(clsFunctions.GetQuote(Me.RecrArea, False)).Append(",").Append(clsFunctions.GetQuote(Me.AreaRemained, False)).Append(",").Append(clsFunctions.GetQuote(Me.SurplusArea, False)).Append(")")
-			clsDataAccessFunctions.AddData(strBuilder.ToString, "NT_ULCUnderSec84Details", "TCDataSource")
+			Me.ULCUS84DetailID = clsDataAccessFunctions.AddData(strBuilder.ToString, "NT_ULCUnderSec84Details", "TCDataSource")
 			Return Me.ULCUS84DetailID
 		Catch exp As Exception
 			Create = -1
@@ -308,6 +308,7 @@ Public Class ULCUS84DetailsCALRERA
 			Return arr
 		Catch exp As Exception
 			clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS84Details", "getUS84Details", exp.Message)
+			Throw exp
 		End Try
 	End Function
 #End Region

@@ -144,13 +144,17 @@ Public Class ULCUS84HeadCALRERA
 #Region "Class SubRoutine For Inserting Data"
 
 	Public Function Create()
+		Dim lbTrans As Boolean
 		Dim strBuilder As New System.Text.StringBuilder
 		Try
+			lbTrans = clsDataAccessFunctions.BeginTrans("TCDataSource")
 
 			strBuilder.Append(" Insert Into NT_ULCUnderSection84 ").Append("(ULCOrderID,CaseNo,ResultDate,ApplicantName,ApplicantAddress,").Append(" NoofPlotOwnedBy,AreaUnderOwner,AreaDeduction,GreenBeltLand,SurplusArea,SurveyNo )").Append(" Values (").Append(Me.ULCOrderID).Append(",").Append(clsFunctions.GetQuote(Me.CaseNo, False)).Append(",").Append(clsFunctions.GetQuote(Me.ResultDate, False)).Append(",").Append(clsFunctions.GetQuote(Me.ApplicantName, False)).Append(",").Append(clsFunctions.GetQuote(Me.ApplicantAddress, False)).Append(",").Append(Me.NoofPlotOwnedBy).Append(",").Append(Me.AreaUnderOwner).Append(",").Append(Me.AreaDeduction).Append(",").Append(Me.GreenBeltLand).Append(",").Append(Me.SurplusArea).Append(",").Append(clsFunctions.GetQuote(Me.SurveyNo, False)).Append(")")
 			Me.ULCUS84ID = clsDataAccessFunctions.AddData(strBuilder.ToString, "NT_ULCUnderSection84", "TCDataSource")
 			createUS84Details()
+			clsDataAccessFunctions.CommitTrans(lbTrans, "TCDataSource")
 		Catch exp As Exception
+			clsDataAccessFunctions.RollBackTrans(lbTrans, "TCDataSource")
 			Create = -1
 			clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS84Head", "Create", exp.Message)
 			Throw exp
@@ -166,6 +170,7 @@ Public Class ULCUS84HeadCALRERA
 				oUS84DetailsBO.Create()
 			Next
 		Catch exp As Exception
+			Throw exp
 		End Try
 	End Function
 #End Region
@@ -173,8 +178,10 @@ Public Class ULCUS84HeadCALRERA
 #Region "Class SubRoutine For Updating Data"
 
 	Public Function Update()
+		Dim lbTrans As Boolean
 		Dim strBuilder As New System.Text.StringBuilder
 		Try
+			lbTrans = clsDataAccessFunctions.BeginTrans("TCDataSource")
 			strBuilder.Append(" UPDate NT_ULCUnderSection84 set  ").Append(" ULCOrderID = ").Append(Me.ULCOrderID)
 			strBuilder.Append(",").Append("CaseNo = ").Append(clsFunctions.GetQuote(Me.CaseNo, False))
 			strBuilder.Append(",").Append("ResultDate = ").Append(clsFunctions.GetQuote(Me.ResultDate, False))
@@ -189,8 +196,10 @@ Public Class ULCUS84HeadCALRERA
 			strBuilder.Append(" where ULCUS84ID = ").Append(Me.ULCUS84ID)
 			clsDataAccessFunctions.UpdateData(strBuilder.ToString(), "TCDataSource")
 			updateUS84Details()
+			clsDataAccessFunctions.CommitTrans(lbTrans, "TCDataSource")
 			Exit Function
 		Catch exp As Exception
+			clsDataAccessFunctions.RollBackTrans(lbTrans, "TCDataSource")
 			clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS84Head", "Update", exp.Message)
 			Throw exp
 		Finally
@@ -219,6 +228,7 @@ Public Class ULCUS84HeadCALRERA
 
 		Catch exp As Exception
 			clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "ULCUS84Details", "getUS84Details", exp.Message)
+			Throw exp
 		End Try
 	End Function
 
@@ -279,7 +289,7 @@ Public Class ULCUS84HeadCALRERA
 				oUS84DetailsBO.Create()
 			Next
 		Catch exp As Exception
-
+			Throw exp
 		End Try
 	End Function
 #End Region

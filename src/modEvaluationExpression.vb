@@ -289,15 +289,13 @@ exit_sub:
     End Sub
 
     ''' <summary>
-    ''' Cuts the string form at the decimal point and adds 1, e.g. 2.1 gives 3. Whole numbers
-    ''' are returned unchanged.
+    ''' Rounds a fraction up to the next whole number, e.g. 2.1 gives 3 and -2.5 gives -2. Whole
+    ''' numbers are returned unchanged.
     ''' </summary>
     Public Function roundUp(ByVal dblValue As Double) As Double
         On Error GoTo Error_Renamed
-        Dim Position As Long
-        Position = InStr(1, dblValue, ".", vbTextCompare)
-        If Position > 0 Then
-            roundUp = CDbl(Left(CStr(dblValue), Position)) + 1
+        If dblValue <> Int(dblValue) Then
+            roundUp = Int(dblValue) + 1
         Else
             roundUp = dblValue
         End If

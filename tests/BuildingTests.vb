@@ -49,6 +49,17 @@ Public Class BuildingTests
         loAgain.objBuildingDetails.RemoveAt(0)
         loAgain.Save()
         Assert.Equal(2, Rows("SELECT * FROM BPTMC_BuildingDetails WHERE BuildingHeadID = " & loHead.BuildingHeadID).Count)
+
+        ' A header left with no rows still loads, so saving it again keeps one header.
+        loAgain.objBuildingDetails.Clear()
+        loAgain.Save()
+        Dim loBare As New CALRERABuildingHead
+        loBare.GetBuildingHead(74001)
+        Assert.Equal(loHead.BuildingHeadID, loBare.BuildingHeadID)
+        Assert.Equal("C-1", loBare.AreaZone)
+        Assert.Empty(loBare.objBuildingDetails)
+        loBare.Save()
+        Assert.Equal(1, Rows("SELECT * FROM BPTMC_BuildingHead WHERE ProposalID = 74001").Count)
     End Sub
 
     <Fact>
@@ -70,7 +81,7 @@ Public Class BuildingTests
     End Sub
 
     <Fact>
-    Public Sub BuildingHead_FailingRowIsLoggedWhileTheRestCommits()
+    Public Sub BuildingHead_FailingRowRollsBackTheSave()
         Dim loHead As New CALRERABuildingHead
         loHead.ProposalID = 74201
         loHead.AreaZone = "R-3"
@@ -79,12 +90,9 @@ Public Class BuildingTests
         loHead.objBuildingDetails.Add(NewBuilding("Twin wing"))
         loHead.objBuildingDetails.Add(NewBuilding("Twin wing"))
         loHead.objBuildingDetails.Add(NewBuilding("Wing C"))
-        Dim lsLogged As String = ErrorLogDuring(AddressOf loHead.Save)
+        Dim lsLogged As String = ErrorLogDuring(Sub() Assert.ThrowsAny(Of Exception)(AddressOf loHead.Save))
 
-        Dim loRead As New CALRERABuildingHead
-        loRead.GetBuildingHead(74201)
-        Assert.Equal("R-3", loRead.AreaZone)
-        Assert.Equal({"Twin wing", "Wing C"}, Names(loRead))
+        Assert.Equal(0, Rows("SELECT * FROM BPTMC_BuildingHead WHERE ProposalID = 74201").Count)
         Assert.Contains(vbTab & "CALRERABuildingDetails" & vbTab & "Save" & vbTab & "23505:", lsLogged)
     End Sub
 

@@ -75,7 +75,8 @@ Public Class ChallanTests
         Dim loPaid As DataSet = New CALRERAChallan().GetChallanRecord(75101, loNew.ChallanId, "Normal,Penalty", "CH/1", miPaymentDue:=CALRERAChallan.ChallanStatusEnum.Paid)
         Assert.Equal(1600.0, loPaid.Tables(0).Rows(0)("TotalChallanAmount"))
         Assert.Equal("Camp", loPaid.Tables(0).Rows(0)("BranchName"))
-        Assert.Null(New CALRERAChallan().GetChallanRecord(75101, miPaymentDue:=CALRERAChallan.ChallanStatusEnum.UnPaid))
+        ' No challan matches: the set comes back empty.
+        Assert.Empty(New CALRERAChallan().GetChallanRecord(75101, miPaymentDue:=CALRERAChallan.ChallanStatusEnum.UnPaid).Tables(0).Rows)
     End Sub
 
     <Fact>
@@ -109,11 +110,18 @@ Public Class ChallanTests
     End Sub
 
     <Fact>
-    Public Sub Challan_FailingLineRollsBackChallanAndLines()
+    Public Sub Challan_FailingSavesRollBackAndThrow()
         ' NaN is not a number the database takes, so the second line's insert fails.
-        Dim loChallan As CALRERAChallan = NewChallan(75401, "CH/41", #4/1/2026#, NewLine(1001, 100), NewLine(1002, Double.NaN))
+        Dim loChallan As New CALRERAChallan With {.ProposalID = 75401, .ChallanNo = "CH/41"}
+        loChallan.BUDGETDETAILS.AddRange({NewLine(1001, 100), NewLine(1002, Double.NaN)})
+        Assert.ThrowsAny(Of Exception)(Function() loChallan.CreateCALRERAChallan())
         Assert.Equal(0, Rows("SELECT * FROM BPTMC_TemplateChallan WHERE ProposalID = 75401").Count)
         Assert.Equal(0, Rows("SELECT * FROM BPTMC_ChallanBudgetDetails WHERE ChallanID = " & loChallan.ChallanId).Count)
+
+        Dim loSaved As CALRERAChallan = NewChallan(75402, "CH/42", #4/1/2026#, NewLine(1001, 100))
+        loSaved.TotalChallanAmount = Double.NaN
+        Assert.ThrowsAny(Of Exception)(Function() loSaved.updateCALRERAChallan())
+        Assert.Equal(100.0, Scalar("SELECT TotalChallanAmount FROM BPTMC_TemplateChallan WHERE ProposalID = 75402"))
     End Sub
 
     <Fact>
@@ -145,6 +153,7 @@ Public Class ChallanTests
 
         Assert.Equal({76400L, 76200L}, IDs(loAgain.GetReconciliationChallan(75501, "ChallanNo", SortOrderEnum.DESCENDING), "ChallanId"))
         Assert.Equal({76200L, 76400L}, IDs(loAgain.GetReconciliationChallan(75501), "ChallanId"))
+        Assert.ThrowsAny(Of Exception)(Function() loAgain.GetReconciliationChallan(75501, "NoSuchColumn"))
     End Sub
 
     <Fact>

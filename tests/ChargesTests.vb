@@ -105,7 +105,7 @@ Public Class ChargesTests
         Dim laCases As New Dictionary(Of String, Double) From {
             {"2 + 3 * 4", 14}, {"-2 ^ 2", -4}, {"2 ^ 3 ^ 2", 64}, {"7.6 \ 2", 4}, {"7 mod 4 + 1", 4},
             {"(3 > 2) + (2 > 3)", -1}, {"(1 = 1) and (2 <> 2)", 0}, {"not (1 >= 2)", -1},
-            {"ceiling(2.1)", 3}, {"ceiling(4)", 4}, {"abs(-6) + int(2.7) + sqr(9)", 11}}
+            {"ceiling(2.1)", 3}, {"ceiling(4)", 4}, {"ceiling(-2.5)", -2}, {"abs(-6) + int(2.7) + sqr(9)", 11}}
         Dim liType As Long = 3400
         For Each loCase As KeyValuePair(Of String, Double) In laCases
             liType += 1

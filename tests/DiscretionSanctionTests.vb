@@ -80,6 +80,10 @@ Public Class DiscretionSanctionTests
         Assert.Equal("OC/3", loAgain.OCCNo)
         Assert.Equal(#11/2/2026#, loAgain.OCCDate)
         Assert.Equal(1.4, loAgain.FSIResidential)
+
+        ' NaN is not a number the database takes; the failed update tells the caller.
+        loAgain.FSIResidential = Double.NaN
+        Assert.ThrowsAny(Of Exception)(Function() loAgain.UpdateSanctionDetails())
     End Sub
 
 End Class

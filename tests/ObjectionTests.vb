@@ -37,17 +37,26 @@ Public Class ObjectionTests
 
     <Fact>
     Public Sub Check_RaisesTheObjectionsOfAProposal()
-        Dim llProposal As Long = NewProposal(84001, #4/1/2026#, 3, 1)
+        Dim llProposal As Long = NewProposal(84001, #9/1/2025#, 3, 1)
         Dim loFound As DataSet = New NT_Objections().CheckProposalforObjections(llProposal, 901)
         Assert.Equal({"Extract date", "Owner not signed"}, Objections(loFound, "ObjectionDesciption"))
         Assert.Equal({"", "Extract12 Ram"}, Objections(loFound, "Remarks"))
         Assert.Equal("7/12 extract", loFound.Tables(0).Rows(0)("DocumentName"))
+        ' A second check gives the objections of its own run only.
+        Assert.Equal({"Extract date", "Owner not signed"}, Objections(New NT_Objections().CheckProposalforObjections(llProposal, 901), "ObjectionDesciption"))
     End Sub
 
     <Fact>
     Public Sub Check_RulesOnDatesVerificationAndBadProposals()
-        ' An extract dated more than six months before the inward date raises no objection 15.
-        Assert.Empty(New NT_Objections().CheckProposalforObjections(NewProposal(84101, #9/1/2025#, 1, 1), 901).Tables(0).Rows)
+        ' An extract dated within six months before the inward date raises no objection 15.
+        Assert.Empty(New NT_Objections().CheckProposalforObjections(NewProposal(84101, #4/1/2026#, 1, 1), 901).Tables(0).Rows)
+        ' Nor does a verified property card of that age; one more than six months old raises 22.
+        Dim llCarded As Long = NewProposal(84103, #4/1/2026#, 1, 1)
+        Exec("INSERT INTO NT_PropCardDetails (CardDetailID, CardID, ProposalID, CardNo, CardDate, SheetNo, BIChecked) VALUES (84103, 1, " & llCarded & ", '7', '2026-04-01', '2', 1)",
+             "INSERT INTO NT_Document_CheckList (ProposalID, DocumentID, AttachedFlag, VerifiedFlag, DocumentProcessID) VALUES (" & llCarded & ", 3, 1, 1, 0)")
+        Assert.Empty(New NT_Objections().CheckProposalforObjections(llCarded, 901).Tables(0).Rows)
+        Exec("UPDATE NT_PropCardDetails SET CardDate = '2025-11-01' WHERE CardDetailID = 84103")
+        Assert.Equal({"Card date"}, Objections(New NT_Objections().CheckProposalforObjections(llCarded, 901), "ObjectionDesciption"))
         ' Nothing is raised against a document that is not verified.
         Assert.Empty(New NT_Objections().CheckProposalforObjections(NewProposal(84102, #4/1/2026#, 3, 0), 901).Tables(0).Rows)
 
@@ -64,7 +73,7 @@ Public Class ObjectionTests
 
     <Fact>
     Public Sub Generate_PerCaseTypeInUpdateModeAndListTheLatest()
-        Dim llProposal As Long = NewProposal(84201, #4/1/2026#, 3, 1, NT_Objections.CaseType.NewCase)
+        Dim llProposal As Long = NewProposal(84201, #9/1/2025#, 3, 1, NT_Objections.CaseType.NewCase)
         ' The NA order's land area differs from the plot area, and the NA order is verified.
         Exec("INSERT INTO NT_NAOrder (ProposalID, LandArea) VALUES (" & llProposal & ", 480)",
              "INSERT INTO NT_Document_CheckList (ProposalID, DocumentID, AttachedFlag, VerifiedFlag, DocumentProcessID) VALUES (" & llProposal & ", 20, 1, 1, 1)")
@@ -123,6 +132,17 @@ Public Class ObjectionTests
         loAgain.getNTObjectionHead(plProposalID:=85001)
         Assert.Equal(904, loAgain.CreatedByID)
         Assert.Equal({17L}, loAgain.NTObjectionDetails.Cast(Of NTObjectionDetails)().Select(Function(d) d.ObjectionID).ToArray())
+
+        ' The database refuses a second "twice" remark under one head, so that detail fails: the
+        ' save is undone and the caller is told.
+        Exec("CREATE UNIQUE INDEX IF NOT EXISTS one_twice_remark ON NT_ObjectionDetails (ObjHeadID) WHERE Remarks = 'twice'")
+        Dim laTwice As New ArrayList From {New NTObjectionDetails With {.ObjectionID = 15, .Remarks = "twice"}, New NTObjectionDetails With {.ObjectionID = 22, .Remarks = "twice"}}
+        loAgain.NTObjectionDetails = laTwice
+        Assert.ThrowsAny(Of Exception)(Function() loAgain.Update())
+        Assert.Equal({"owner"}, Rows("SELECT Remarks FROM NT_ObjectionDetails WHERE ObjHeadID = " & loHead.ObjHeadID).Cast(Of DataRow)().Select(Function(r) CStr(r("Remarks"))).ToArray())
+        Dim loTwice As New NTObjectionHead With {.ProposalID = 85002, .NTObjectionDetails = laTwice}
+        Assert.ThrowsAny(Of Exception)(Function() loTwice.Create())
+        Assert.Equal(0, Rows("SELECT * FROM NT_ObjectionHead WHERE ProposalID = 85002").Count)
 
         Dim loMaster As DataSet = New NTObjectionDetails().GetObjectionMaster(plDocumentID:=3)
         Assert.Equal({"22", "24", "25", "26", "27"}, Objections(loMaster, "ObjectionID"))

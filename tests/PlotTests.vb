@@ -79,6 +79,14 @@ Public Class PlotTests
         loAgain.GetPlotDetailsRecord(72001)
         Assert.Equal("Commercial", loAgain.AreaZone)
         Assert.Equal(1, loAgain.IsTreesShownCorrectly)
+
+        ' The database refuses a second plot in the zone "Green belt", and the caller is told.
+        Exec("CREATE UNIQUE INDEX IF NOT EXISTS one_green_belt ON BPTMC_PlotDetails (AreaZone) WHERE AreaZone = 'Green belt'")
+        loAgain.AreaZone = "Green belt"
+        loAgain.UpdatePlotDetails()
+        Dim loOther As CALRERAPlotDetails = SavePlotDetails(72004)
+        loOther.AreaZone = "Green belt"
+        Assert.ThrowsAny(Of Exception)(Function() loOther.UpdatePlotDetails())
     End Sub
 
     <Fact>

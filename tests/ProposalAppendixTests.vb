@@ -47,6 +47,16 @@ Public Class ProposalAppendixTests
         Assert.Equal(3, loByDoc.NoOfLifts)
         Assert.Equal({1.0, 4.5, 5.5, 6.5, 5.0}, {loByDoc.IsAbuttingTwoStreet, loByDoc.FstStreetPescribedWidth, loByDoc.FstStreetExitingWidth, loByDoc.HowManyTrees, loByDoc.NoOfTreesAffected})
 
+        ' NaN is not a number the database takes, so the A2 half of each save fails: the A1
+        ' half is undone with it and the caller is told.
+        loByDoc.Title = "Lost title"
+        loByDoc.ProposalPlintArea = Double.NaN
+        Assert.ThrowsAny(Of Exception)(Function() loByDoc.updateProposalAnnexureA())
+        Assert.Equal("Shop block", Scalar("SELECT Title FROM BPPMC_TemplateProposals WHERE ProposalID = " & loNew.ProposalID))
+        Dim loBad As New CALRERAProposalAppendixA With {.DocID = 61002, .ProposalPlintArea = Double.NaN}
+        Assert.ThrowsAny(Of Exception)(Function() loBad.CreateProposalAnnexureA())
+        Assert.Equal(0, Rows("SELECT * FROM BPPMC_TemplateProposals WHERE DocID = 61002").Count)
+
         Assert.True(loByDoc.UpdateProposalActionID(loNew.ProposalID, 62002))
         Dim loByAction As New CALRERAProposalAppendixA
         loByAction.getCALRERAProposalAppendixA(3, 62002)
@@ -126,6 +136,11 @@ Public Class ProposalAppendixTests
         loAgain.getCALRERAProposalAppendixB(1, 65001)
         Assert.Equal(410.0, loAgain.NetArea)
         Assert.Equal("road widening", loAgain.WhyNot)
+
+        ' A failed save tells the caller: a second appendix B of the proposal, a NaN area.
+        Assert.ThrowsAny(Of Exception)(Function() New CALRERAProposalAppendixB With {.ProposalID = 65001}.CreateProposalAnnexureB())
+        loAgain.NetArea = Double.NaN
+        Assert.ThrowsAny(Of Exception)(Function() loAgain.updateProposalAnnexureB())
     End Sub
 
 End Class

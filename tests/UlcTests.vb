@@ -90,6 +90,17 @@ Public Class UlcTests
 
     <Fact>
     Public Sub Ulc_Section19Order_CreateLoadUpdateDelete()
+        ' Areas keep their fraction where the decimal separator is a comma.
+        Dim loCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Section19Order()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = loCulture
+        End Try
+    End Sub
+
+    Private Shared Sub Section19Order()
         Dim loOrder As NTULCORDERTMC = NewOrder(NTULCORDERTMC.ULCUnderSection.US22, "ULC/22/1")
         loOrder.ULCUS19.Add(New ULCUS19DetailCALRERA With {.Exemptions = 2, .Area = 33.5})
         NewUlc(86002, 86102, loOrder)
@@ -108,6 +119,12 @@ Public Class UlcTests
         loAgain.Delete()
         Assert.Equal(0, Rows("SELECT * FROM NT_US19Detail WHERE ULCOrderID = " & loDetail.ULCOrderID).Count)
         Assert.Equal(0, Loaded(86002, 86102).ProposalID)
+
+        ' An order row the database refuses undoes the whole record, and the caller is told.
+        Dim loBadOrder As NTULCORDERTMC = NewOrder(NTULCORDERTMC.ULCUnderSection.US22, "ULC/22/9")
+        loBadOrder.ULCUS19.Add(New ULCUS19DetailCALRERA With {.Area = Double.NaN})
+        Assert.ThrowsAny(Of Exception)(Function() NewUlc(86009, 86109, loBadOrder))
+        Assert.Equal(0, Rows("SELECT * FROM NT_ULC WHERE ProposalID = 86009").Count)
     End Sub
 
     <Fact>
@@ -125,8 +142,36 @@ Public Class UlcTests
         Assert.Equal(0, Rows("SELECT * FROM NT_ULCOrder WHERE ULCID = " & loUlc.ULCID).Count)
         Assert.Equal(0, Rows("SELECT * FROM NT_US19Detail WHERE ULCOrderID = " & loOrder.ULCOrderID).Count)
 
+        ' DeleteULCByID narrows to the extract and the document type where they are given.
+        NewUlc(86003, 86105, NewOrder(NTULCORDERTMC.ULCUnderSection.US20a1, "ULC/20/2"))
+        Assert.True(loPick.DeleteULCByID(86003, 86105))
+        Assert.True(loPick.DeleteULCByID(86003, piDocumentType:=NTULCTMC.enDocumentType.PRC))
+        Assert.Equal({86104L}, loPick.GetULCList(86003).Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CLng(r("ExtractDetailID"))).ToArray())
         Assert.True(loPick.DeleteULCByID(86003))
         Assert.Equal(0, loPick.GetULCList(86003).Tables(0).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Section84Head_RefusedRowUndoesTheSave()
+        ' The database refuses a second "Twin" village under one head, so that row's insert fails.
+        Exec("CREATE UNIQUE INDEX IF NOT EXISTS one_twin_village ON NT_ULCUnderSec84Details (ULCUS84ID) WHERE Village = 'Twin'")
+        Dim loTwins As ULCUS84HeadCALRERA = Section84("C-7", 10)
+        loTwins.ULCOrderID = 86701
+        loTwins.ULCUS84Details.Add(New ULCUS84DetailsCALRERA With {.Village = "Twin"})
+        loTwins.ULCUS84Details.Add(New ULCUS84DetailsCALRERA With {.Village = "Twin"})
+        Assert.ThrowsAny(Of Exception)(Function() loTwins.Create())
+        Assert.Equal(0, Rows("SELECT * FROM NT_ULCUnderSection84 WHERE ULCOrderID = 86701").Count)
+
+        Dim loHead As ULCUS84HeadCALRERA = Section84("C-8", 10)
+        loHead.ULCOrderID = 86702
+        loHead.Create()
+        Dim loRead As New ULCUS84HeadCALRERA
+        loRead.getUS84Head(86702)
+        loRead.ULCUS84Details = loTwins.ULCUS84Details
+        Assert.ThrowsAny(Of Exception)(Function() loRead.Update())
+        Dim loAgain As New ULCUS84HeadCALRERA
+        loAgain.getUS84Head(86702)
+        Assert.Equal({"Wakad"}, loAgain.ULCUS84Details.Cast(Of ULCUS84DetailsCALRERA)().Select(Function(d) d.Village).ToArray())
     End Sub
 
     <Fact>
@@ -160,6 +205,16 @@ Public Class UlcTests
         loAgain.getUS20a1Head(87001, loNew.ULCUS20a1ID)
         Assert.Equal(75.5, loAgain.BuildUpAreaSold)
         Assert.Equal({87009L}, loAgain.ULCUS20aTableScheme.Cast(Of ULCUS20a1TableScheme)().Select(Function(s) s.ValueID).ToArray())
+
+        ' NaN is not a number the database takes: a refused scheme row undoes the whole save,
+        ' and the caller is told.
+        loAgain.ULCUS20aTableScheme = New ArrayList From {New ULCUS20a1TableScheme With {.ValueID = 87008, .NoofTenemets = Double.NaN}}
+        Assert.ThrowsAny(Of Exception)(Function() loAgain.Update())
+        Assert.Equal({87009L}, Rows("SELECT ValueID FROM NT_ULCUS20a1TableScheme WHERE ULCUS20a1ID = " & loNew.ULCUS20a1ID).Cast(Of DataRow)().Select(Function(r) CLng(r("ValueID"))).ToArray())
+        Dim loBad As New ULCUS20a1 With {.ULCOrderID = 87002}
+        loBad.ULCUS20aTableScheme.Add(New ULCUS20a1TableScheme With {.ValueID = 87007, .NoofTenemets = Double.NaN})
+        Assert.ThrowsAny(Of Exception)(Function() loBad.Create())
+        Assert.Equal(0, Rows("SELECT * FROM NT_ULCUnderSection20a1 WHERE ULCOrderID = 87002").Count)
 
         Assert.Equal({"Shops"}, New ULCUS20a1TableScheme().GetTableSchemMaster(psType:="S").Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("TSDESC"))).ToArray())
     End Sub
