@@ -217,7 +217,7 @@ Public Class CALRERABuildingHead
 			End If
 			' The list is not cleared first, so calling this twice adds every detail again.
 			For Each lrRow In ldtData.Rows
-				If IsDBNull(lrRow("BuildingID")) Then Exit For
+				If IsDBNull(lrRow("BuildingID")) Then Continue For
 				lcBuildingDetails = New CALRERABuildingDetails
 				lcBuildingDetails.FillData(lrRow)
 				mAlBuildingDetails.Add(lcBuildingDetails)
