@@ -326,6 +326,8 @@ Public Class CALRERAChargesCalculation
         Dim msDesc As String
         Dim mdAmt As Double
         Dim mdTempAmt As Double
+        Dim mdArea As Double
+        Dim mdRate As Double
         Dim i As Integer, iRowCount As Integer
 
         Try
@@ -350,6 +352,10 @@ Public Class CALRERAChargesCalculation
                     Me.Area = 0
                     Me.Rate = 0
                     mdAmt = getCalculateChargesCALRERA(CLng(ay("ID")), strDesc, miPtype)
+                    ' The row keeps these figures of its own head; the call for 1111 below sets
+                    ' Area and Rate again.
+                    mdArea = Me.Area
+                    mdRate = Me.Rate
                     ' Charge 1111 is folded into 1007 rather than listed on its own. A -1 failure
                     ' on 1007 is replaced by a positive 1111 amount.
                     If ay("ID") = 1007 Then
@@ -378,8 +384,8 @@ Public Class CALRERAChargesCalculation
 
                         row("ID") = ay("ID")
                         row("Description") = strDesc
-                        row("Area") = Me.Area()
-                        row("Rate") = Me.Rate()
+                        row("Area") = mdArea
+                        row("Rate") = mdRate
                         row("Amount") = mdAmt
 
                         row.EndEdit()

@@ -58,6 +58,8 @@ Public Class ChargesTests
         Assert.Contains("RESULT = 150", CStr(loTable.Rows(3)("Description")))
         Assert.Equal({200D, 2D}, {CDec(loTable.Rows(0)("Area")), CDec(loTable.Rows(0)("Rate"))})
         Assert.Equal({0D, 0D}, {CDec(loTable.Rows(1)("Area")), CDec(loTable.Rows(1)("Rate"))})
+        ' 1007 keeps the figures of its own rule, not those of the folded 1111.
+        Assert.Equal({10D, 3D}, {CDec(loTable.Rows(2)("Area")), CDec(loTable.Rows(2)("Rate"))})
         Assert.Equal({1.5D, 100D}, {CDec(loTable.Rows(3)("Area")), CDec(loTable.Rows(3)("Rate"))})
     End Sub
 
