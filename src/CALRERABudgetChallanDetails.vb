@@ -182,8 +182,8 @@ Public Class CALRERABudgetChallanDetails
         End Try
     End Function
 
-    Friend Sub Ini_BudgetDetails(ByVal pyDataRow As DataRow, ByVal ayULCNOC As CALRERABudgetChallanDetails)
-        With ayULCNOC
+    Friend Sub Ini_BudgetDetails(ByVal pyDataRow As DataRow, ByVal ayBudgetDetails As CALRERABudgetChallanDetails)
+        With ayBudgetDetails
             .ChallanID = pyDataRow("ChallanId")
             .BudgetID = pyDataRow("BudgetID")
             .Amount = pyDataRow("Amount")

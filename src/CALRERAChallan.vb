@@ -219,17 +219,17 @@ Public Class CALRERAChallan
     End Function
 
     Public Function CreateCALRERAChallan()
-        Dim lbErrFlag As Boolean
+        Dim lbTrans As Boolean
         Try
 
-            lbErrFlag = BeginTrans("TCDataSource")
+            lbTrans = BeginTrans("TCDataSource")
 
             CreateCALRERAChallanWithNoTransaction()
             CreateBudget()
-            CommitTrans(lbErrFlag, "TCDataSource")
+            CommitTrans(lbTrans, "TCDataSource")
         Catch oExc As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAChallan", "CreateCALRERAChallan", oExc.Message)
-            RollBackTrans(lbErrFlag, "TCDataSource")
+            RollBackTrans(lbTrans, "TCDataSource")
             Throw oExc
         Finally
 
@@ -239,10 +239,10 @@ Public Class CALRERAChallan
 
     Private Function CreateBudget()
 
-        Dim lo As CALRERABudgetChallanDetails
-        For Each lo In BUDGETDETAILS()
-            lo.ChallanID = ChallanId()
-            lo.CreateBudgetDetails()
+        Dim lobjBudgetDetails As CALRERABudgetChallanDetails
+        For Each lobjBudgetDetails In BUDGETDETAILS()
+            lobjBudgetDetails.ChallanID = ChallanId()
+            lobjBudgetDetails.CreateBudgetDetails()
         Next
 
     End Function
@@ -382,13 +382,13 @@ Public Class CALRERAChallan
 #Region "Update Challan"
 
     Public Function updateCALRERAChallan()
-        Dim lbErrFlag As Boolean
+        Dim lbTrans As Boolean
         Try
-            lbErrFlag = BeginTrans("TCDataSource")
+            lbTrans = BeginTrans("TCDataSource")
             updateCALRERAChallanWithNoTransaction()
-            CommitTrans(lbErrFlag, "TCDataSource")
+            CommitTrans(lbTrans, "TCDataSource")
         Catch oExc As Exception
-            RollBackTrans(lbErrFlag, "TCDataSource")
+            RollBackTrans(lbTrans, "TCDataSource")
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAChallan", "updateCALRERAChallanWithNoTransaction", oExc.Message)
             Throw oExc
         Finally

@@ -88,11 +88,11 @@ Public Class CALRERADiscretionDetails
         'Purpose    : To Create  Discretion Details
         'Date       : 20 Apr 2007
         '--------------------------------------------
-        Dim lbValue As Boolean
+        Dim lbTrans As Boolean
         Dim lsSql As String
         Try
             '-- Begin the Transaction
-            lbValue = BeginTrans("TCDataSource")
+            lbTrans = BeginTrans("TCDataSource")
             lsSql = " Insert Into BPTMC_DescretionDetails(ProposalID, DesignationID, RuleID, PersonID, CreatedOn, " & vbCrLf & _
             " LastModified, DiscretionRemarks "
             lsSql = lsSql & ")" & vbCrLf
@@ -105,11 +105,11 @@ Public Class CALRERADiscretionDetails
                                          GetQuote(msDiscretionRemarks)
             lsSql = lsSql & ")" & vbCrLf
             Call AddData(lsSql, "BPTMC_DescretionDetails", "TCDataSource")
-            Call CommitTrans(lbValue, "TCDataSource")
+            Call CommitTrans(lbTrans, "TCDataSource")
             Return mlProposalID
         Catch objException As Exception
             'Rollback the Initiated Transaction
-            Call RollBackTrans(lbValue, "TCDataSource")
+            Call RollBackTrans(lbTrans, "TCDataSource")
             Return 0
         Finally
         End Try
@@ -120,7 +120,7 @@ Public Class CALRERADiscretionDetails
         'Purpose    : To Create  Discretion Status
         'Date       : 20 Apr 
         '--------------------------------------------
-        Dim lbValue As Boolean
+        Dim lbTrans As Boolean
         Dim lsSql, lsStatus As String
         Dim ldt As DataTable
         Try
@@ -132,7 +132,7 @@ Public Class CALRERADiscretionDetails
                 lsStatus = "N"
             End If
             '-- Begin the Transaction
-            lbValue = BeginTrans("TCDataSource")
+            lbTrans = BeginTrans("TCDataSource")
             ' Select-then-write keeps at most one status row per ProposalID and RuleID: an
             ' existing row is updated, otherwise one is inserted.
             lsSql = "Select  ProposalID from BPTMC_Discr_RuleStatus where ProposalID = " & mlProposalID & " and RuleID = " & mlRuleID & ""
@@ -149,13 +149,13 @@ Public Class CALRERADiscretionDetails
                 lsSql = lsSql & ")" & vbCrLf
             End If
             Call AddData(lsSql, "BPTMC_Discr_RuleStatus", "TCDataSource")
-            Call CommitTrans(lbValue, "TCDataSource")
+            Call CommitTrans(lbTrans, "TCDataSource")
             ' Returns mlProposalID on success and 0 after a rollback, so callers can tell the two
             ' apart.
             Return mlProposalID
         Catch objException As Exception
             'Rollback the Initiated Transaction
-            Call RollBackTrans(lbValue, "TCDataSource")
+            Call RollBackTrans(lbTrans, "TCDataSource")
             Return 0
         Finally
 
@@ -260,11 +260,11 @@ Public Class CALRERADiscretionDetails
                                             ByVal plRuleID As Long, _
                                     ByVal plDesignationID As Long)
 
-        Dim lbValue As Boolean
+        Dim lbTrans As Boolean
         Dim lsSql As String
         Try
             '-- Begin the Transaction
-            lbValue = BeginTrans("TCDataSource")
+            lbTrans = BeginTrans("TCDataSource")
             lsSql = "UPDATE BPTMC_DescretionDetails SET "
             lsSql = lsSql & " PersonID = " & mlPersonID & " , " & vbCrLf & _
             " LastModified = " & GetQuote(mdtLastModified) & " , " & vbCrLf & _
@@ -276,10 +276,10 @@ Public Class CALRERADiscretionDetails
                              "DesignationID = " & plDesignationID
             Call UpdateData(lsSql, "TCDataSource")
             '-- Commit the Current Transaction
-            Call CommitTrans(lbValue, "TCDataSource")
+            Call CommitTrans(lbTrans, "TCDataSource")
         Catch objException As Exception
             'Rollback the Initiated Transaction
-            Call RollBackTrans(lbValue, "TCDataSource")
+            Call RollBackTrans(lbTrans, "TCDataSource")
         Finally
         End Try
     End Function

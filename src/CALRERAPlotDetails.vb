@@ -362,7 +362,7 @@ Public Class CALRERAPlotDetails
 
     Public Function GetPlotDetailsRecord(ByVal plProposalID As Long)
         Dim lsSQL As String
-        Dim ldswComment As New DataSet
+        Dim ldsPlotDetails As New DataSet
         Try
 
             lsSQL = "SELECT   ProposalID , AreaZone, Generating_TDR_Zone, Receiving_TDR_Zone, " & vbCrLf
@@ -375,10 +375,10 @@ Public Class CALRERAPlotDetails
 
             lsSQL &= " FROM BPTMC_PlotDetails WHERE ProposalID = " & plProposalID
 
-            ldswComment = DataAccess.clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource")
+            ldsPlotDetails = DataAccess.clsDataAccessFunctions.GetData(lsSQL, "", Nothing, "TCDataSource")
 
             ' With no stored row the object is left as it was, ProposalID 0 on a new one.
-            If ldswComment.Tables(0).Rows.Count <> 0 Then Ini_CALRERAPlotDetails(ldswComment.Tables(0).Rows(0))
+            If ldsPlotDetails.Tables(0).Rows.Count <> 0 Then Ini_CALRERAPlotDetails(ldsPlotDetails.Tables(0).Rows(0))
 
         Catch ex As Exception
             DataAccess.clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERAPlotDetails", "GetPlotDetailsRecord", ex.Message)

@@ -75,7 +75,7 @@ Public Class NTObjectionDetails
     ''' <remarks></remarks>
     Public Function getObjectionDetails(ByVal plObjHeadID As Int64, Optional ByVal ReturnDs As Boolean = False)
         Dim lsSQL As New StringBuilder
-        Dim ldsOrderNo As DataSet = New DataSet
+        Dim ldsObjectionDetails As DataSet = New DataSet
         Dim larrObjectionDetails As New ArrayList
         Try
             lsSQL.Append(" select ObjHeadID, NT_ObjectionDetails.ObjectionID as ObjectionID, Remarks ,")
@@ -83,16 +83,16 @@ Public Class NTObjectionDetails
             lsSQL.Append(" Inner join NT_ObjectionMaster on NT_ObjectionDetails.ObjectionID = NT_ObjectionMaster.ObjectionID ")
             lsSQL.Append(" where ObjHeadID  = ").Append(plObjHeadID)
 
-            ldsOrderNo = clsDataAccessFunctions.GetData(lsSQL.ToString, , Nothing, "TCDataSource")
+            ldsObjectionDetails = clsDataAccessFunctions.GetData(lsSQL.ToString, , Nothing, "TCDataSource")
             If ReturnDs Then
-                getObjectionDetails = ldsOrderNo
+                getObjectionDetails = ldsObjectionDetails
             Else
                 Dim lobjNTObjectionDetails As NTObjectionDetails
-                If ldsOrderNo.Tables(0).Rows.Count <> 0 Then
+                If ldsObjectionDetails.Tables(0).Rows.Count <> 0 Then
                     Dim liCount As Int32
-                    For liCount = 0 To ldsOrderNo.Tables(0).Rows.Count - 1
+                    For liCount = 0 To ldsObjectionDetails.Tables(0).Rows.Count - 1
                         lobjNTObjectionDetails = New NTObjectionDetails
-                        Ini_NTObjectionDetails(ldsOrderNo.Tables(0).Rows(liCount), lobjNTObjectionDetails)
+                        Ini_NTObjectionDetails(ldsObjectionDetails.Tables(0).Rows(liCount), lobjNTObjectionDetails)
                         larrObjectionDetails.Add(lobjNTObjectionDetails)
                     Next
                 End If

@@ -207,9 +207,9 @@ Public Class NTULCORDERTMC
 
 
     Friend Function getULCUnderSection19()
-        Dim larrULCUS19 As New ULCUS19DetailCALRERA
-        larrULCUS19.GetULCUS19ByID(ULCOrderID)
-        marrULCUS19.Add(larrULCUS19)
+        Dim lobjULCUS19Detail As New ULCUS19DetailCALRERA
+        lobjULCUS19Detail.GetULCUS19ByID(ULCOrderID)
+        marrULCUS19.Add(lobjULCUS19Detail)
     End Function
 
     Friend Function getULCUnderSection84()

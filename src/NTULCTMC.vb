@@ -444,7 +444,7 @@ Public Class NTULCTMC
         Dim x As Integer
         Dim lyULCSectionData As Object
         Dim lyRetArr As New ArrayList
-        Dim lyDblTotActualArea As Double
+        Dim lyDblTenements As Double
         Try
 
             lsSQL = New System.Text.StringBuilder
@@ -463,17 +463,17 @@ Public Class NTULCTMC
                     ' that matched no case would add 0 instead of the previous row's value.
                     Select Case lyULCSectionData
                         Case 7, 11, 15
-                            lyDblTotActualArea = lyDT.Rows(x)("NoofTenemets")
+                            lyDblTenements = lyDT.Rows(x)("NoofTenemets")
                         Case 8, 12, 16
-                            lyDblTotActualArea = lyDT.Rows(x)("NoofTenemets")
+                            lyDblTenements = lyDT.Rows(x)("NoofTenemets")
                         Case 9, 13, 17
-                            lyDblTotActualArea = lyDT.Rows(x)("NoofTenemets")
+                            lyDblTenements = lyDT.Rows(x)("NoofTenemets")
                         Case 10, 14, 18
-                            lyDblTotActualArea = lyDT.Rows(x)("NoofTenemets")
+                            lyDblTenements = lyDT.Rows(x)("NoofTenemets")
                     End Select
 
-                    lyRetArr.Add(lyDblTotActualArea)
-                    lyDblTotActualArea = 0
+                    lyRetArr.Add(lyDblTenements)
+                    lyDblTenements = 0
 
                 Next
             End If
@@ -537,7 +537,7 @@ Public Class NTVerifyDocument
     Public Function CheckSiteVisitObjection(ByVal plProposalID As Long) As DataSet
         Dim lyCALRERAPlotDetails As New CALRERAPlotDetails
         Dim lnInParts(18) As Integer
-        Dim d12 As New DataSet
+        Dim ldsReport As New DataSet
 
         lyCALRERAPlotDetails.GetPlotDetailsRecord(plProposalID)
         ' A new table is built on each call, so rows from earlier calls are not carried over.
@@ -571,12 +571,12 @@ Public Class NTVerifyDocument
                 If .IsOccupantTenentsTallies = 0 Then addRow("Number of occupant/tenants does not tallies with document submitted")
 
 
-                d12.Tables.Add(ayRptDataTable)
+                ldsReport.Tables.Add(ayRptDataTable)
 
             End If
         End With
 
-        Return d12
+        Return ldsReport
     End Function
 
     ''' <summary>

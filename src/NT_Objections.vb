@@ -608,13 +608,13 @@ Public Class NT_Objections
     Public Function getHolderName(ByVal mlID As String) As String
         Dim adt As DataTable
         Dim objNTE As New NTExtract
-        Dim r As String
+        Dim lsOwnerIDs As String
         adt = New DataTable
         Try
 
             ' Val turns a non-numeric ID into 0.
             adt = objNTE.GetNTExtractAttornyGroupDetailsByID(Val(mlID))
-            If adt.Rows.Count > 0 Then r = adt.Rows(0).Item("OwnerIDs")
+            If adt.Rows.Count > 0 Then lsOwnerIDs = adt.Rows(0).Item("OwnerIDs")
 
         Catch ex As Exception
 
@@ -623,7 +623,7 @@ Public Class NT_Objections
             objNTE = Nothing
             adt = Nothing
         End Try
-        Return r
+        Return lsOwnerIDs
 
     End Function
 

@@ -129,9 +129,9 @@ Public Class ULCUS20a1TableScheme
     ''' Fills the given object in place. The local is only an alias, so setting it to Nothing leaves
     ''' the caller's object filled. A DBNull in any column makes CType throw.
     ''' </summary>
-    Friend Sub Ini_NTULCUS20aTableScheme(ByVal pyDataRow As DataRow, ByVal ayULCUS84Details As ULCUS20a1TableScheme)
+    Friend Sub Ini_NTULCUS20aTableScheme(ByVal pyDataRow As DataRow, ByVal ayULCUS20aTableScheme As ULCUS20a1TableScheme)
         Dim yCTDetails As ULCUS20a1TableScheme
-        yCTDetails = ayULCUS84Details
+        yCTDetails = ayULCUS20aTableScheme
 
         yCTDetails.ULCUS20a1ID = CType(pyDataRow.Item("ULCUS20a1ID"), Long)
         yCTDetails.ValueID = CType(pyDataRow.Item("ValueID"), Long)

@@ -293,17 +293,17 @@ exit_sub:
     ''' numbers are returned unchanged.
     ''' </summary>
     Public Function roundUp(ByVal dblValue As Double) As Double
-        On Error GoTo Error_Renamed
+        On Error GoTo Error_Handler
         If dblValue <> Int(dblValue) Then
             roundUp = Int(dblValue) + 1
         Else
             roundUp = dblValue
         End If
-Exit_Renamed:
+Exit_Function:
         Exit Function
-Error_Renamed:
+Error_Handler:
         MsgBox(Err.Description, vbInformation, "Round Up")
-        Resume Exit_Renamed
+        Resume Exit_Function
     End Function
 
 End Module
