@@ -253,7 +253,6 @@ Public Class CALRERAAreaDetails
     ''' </summary>
     Public Function GetCALRERAAreaDetails(ByVal plProposalID As Long, Optional ByVal mbIsGroupByPlot As Boolean = False) As DataSet
         Dim lsSql As String
-        Dim ayDataset As DataSet = New DataSet()
         Try
             If mbIsGroupByPlot = False Then
                 lsSql = "SELECT  " & _
@@ -273,9 +272,7 @@ Public Class CALRERAAreaDetails
                    " WHERE ProposalID = " & plProposalID & " group by PlotExtractID, PRoposalID, NT_PlotExtractDetails.PlotDesc  "
 
             End If
-            ayDataset = GetData(lsSql, "", Nothing, "TCDataSource")
-
-            Return ayDataset
+            Return GetData(lsSql, "", Nothing, "TCDataSource")
 
 
         Catch ex As Exception

@@ -60,7 +60,6 @@ Public Class CALRERABudgetChallanDetails
     ''' ChallanID.
     ''' </summary>
     Public Function CreateBudgetDetails()
-        Dim blnTrans As Boolean
         Dim lsSql As String
 
         Try
@@ -88,8 +87,6 @@ Public Class CALRERABudgetChallanDetails
     Public Function GetBudgetMaster(Optional ByVal plID As String = "ALL", Optional ByVal psBudgetHead As String = "ALL", Optional ByVal plBudgetCode As Long = -1, Optional ByVal psType As String = "ALL", Optional ByVal psDescription As String = "ALL", Optional ByVal plParentID As Long = -1, Optional ByVal SortOrder As String = " SortID ", Optional ByVal Orderby As System.Windows.Forms.SortOrder = System.Windows.Forms.SortOrder.Ascending) As DataSet
 
         Dim lsSql As String
-        Dim ayDataTable As DataTable
-        Dim ayDataset As DataSet
 
         Try
             lsSql = ""
@@ -130,9 +127,7 @@ Public Class CALRERABudgetChallanDetails
                 End If
             End If
 
-            ayDataset = GetData(lsSql, "", Nothing, "TCDataSource")
-
-            Return ayDataset
+            Return GetData(lsSql, "", Nothing, "TCDataSource")
         Catch ex As Exception
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERABudgetChallanDetails", "GetBudgetMaster", ex.Message)
         Finally
@@ -196,7 +191,6 @@ Public Class CALRERABudgetChallanDetails
     ''' CreateBudgetDetails. Errors are logged and rethrown.
     ''' </summary>
     Public Function updateCALRERABudgetChallan()
-        Dim blnTrans As Boolean
         Dim lsSql As String
 
         Try
@@ -221,8 +215,6 @@ Public Class CALRERABudgetChallanDetails
     Public Function GetBudgetMasterChallan(Optional ByVal plID As String = "ALL", Optional ByVal psBudgetHead As String = "ALL", Optional ByVal plBudgetCode As Long = -1, Optional ByVal psType As String = "ALL", Optional ByVal psDescription As String = "ALL", Optional ByVal plParentID As Long = -1, Optional ByVal SortOrder As String = " SortID ", Optional ByVal plChallanID As Long = -1, Optional ByVal Orderby As System.Windows.Forms.SortOrder = System.Windows.Forms.SortOrder.Ascending) As DataSet
 
         Dim lsSql As String
-        Dim ayDataTable As DataTable
-        Dim ayDataset As DataSet
 
         Try
             lsSql = ""
@@ -260,9 +252,7 @@ Public Class CALRERABudgetChallanDetails
                 End If
             End If
 
-            ayDataset = GetData(lsSql, "", Nothing, "TCDataSource")
-
-            Return ayDataset
+            Return GetData(lsSql, "", Nothing, "TCDataSource")
         Catch ex As Exception
             ' Failures here are logged under the name GetBudgetMaster.
             ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates.CALRERA", "CALRERABudgetChallanDetails", "GetBudgetMaster", ex.Message)

@@ -309,7 +309,6 @@ Public Class CALRERAChargesCalculation
     ''' head. Any exception is logged and rethrown.
     ''' </summary>
     Public Function CalculateLORRETORCharges() As DataSet
-        Dim ssql As String
         Dim strDesc As String
         Dim strTempDesc As String
         Dim oBudgetMaster As CALRERABudgetChallanDetails
@@ -321,9 +320,6 @@ Public Class CALRERAChargesCalculation
         oDataSet = New DataSet
         odtResult = New DataTable
 
-        Dim mlChargeType As Long
-        Dim mlID As Long
-        Dim msDesc As String
         Dim mdAmt As Double
         Dim mdTempAmt As Double
         Dim mdArea As Double
@@ -456,11 +452,9 @@ Public Class CALRERAChargesCalculation
     ''' </summary>
     Public Function CalculateCharges(ByVal miChargesType As Long, ByRef strDesc As String, ByVal ParamArray pvFlagValue() As Object) As Double
         Dim ssqlString As String
-        Dim sTemp As String
-        Dim strTemp As String
+        Dim iLastIndex As Integer
         Dim i As Integer
         Dim j As Integer
-        Dim strCondition As String
         Dim strArea As String
         Dim strMin As String
         Dim strMax As String
@@ -468,24 +462,20 @@ Public Class CALRERAChargesCalculation
         Dim strTempAreaCalc As String
         Dim Min As Double
         Dim Max As Double
-        Dim bMinSet As Boolean
-        Dim bMaxSet As Boolean
         Dim mdDefalutAmt As Double
         Dim mdRateAmt As Double
         Dim strUpperCondition As String
 
         Dim mdCondition As Double
-        Dim TempArea As Double
         Dim mdArea As Double
-        Dim mdRate As Double
 
 
         Try
             ' UBound is one less than the count, so a valid even count gives an odd UBound. With
             ' no pairs at all, UBound is -1 and -1 Mod 2 is -1, so the call is accepted.
-            strTemp = UBound(pvFlagValue)
+            iLastIndex = UBound(pvFlagValue)
 
-            If CDbl(strTemp) Mod 2 = 0 Then
+            If iLastIndex Mod 2 = 0 Then
                 CalculateCharges = -1
                 Exit Function
             End If
@@ -525,7 +515,7 @@ Public Class CALRERAChargesCalculation
 
                     ' Tokens are replaced in the order the pairs are given. Tokens absent from the
                     ' rule text are left alone.
-                    For i = 0 To CInt(strTemp) Step 2
+                    For i = 0 To iLastIndex Step 2
                         ' The colons keep a short name from matching inside a longer one: ":FSI:"
                         ' is not found in ":FSIR:".
                         strTempCon = Replace(strTempCon, ":" & pvFlagValue(i) & ":", pvFlagValue(i + 1))

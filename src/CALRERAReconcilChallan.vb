@@ -226,9 +226,7 @@ Public Class CALRERAReconcilChallan
         End If
 
         Try
-            Dim dsTemp As DataSet
-            dsTemp = clsDataAccessFunctions.GetData(Sql, , , "TCDataSource")
-            Return dsTemp
+            Return clsDataAccessFunctions.GetData(Sql, , , "TCDataSource")
         Catch ex As Exception
             clsFunctions.ErrorLog(Today, "RALNETEC.BPAMS.FormTemplates", "CALRERAReconcilChallan", "GetReconciliationChallan", ex.Message)
             Throw (ex)

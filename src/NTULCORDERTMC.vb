@@ -246,7 +246,7 @@ Public Class NTULCORDERTMC
     End Function
 
     Private Function updateUS19Details()
-        Dim lobjULCUS19Details As New ULCUS19DetailCALRERA
+        Dim lobjULCUS19Details As ULCUS19DetailCALRERA
         If ULCUS19.Count <> 0 Then
             lobjULCUS19Details = ULCUS19(0) 'always one Record
             lobjULCUS19Details.Update()
@@ -254,7 +254,7 @@ Public Class NTULCORDERTMC
     End Function
 
     Private Function updateUS84Details()
-        Dim lobjULCUS84Details As New ULCUS84HeadCALRERA
+        Dim lobjULCUS84Details As ULCUS84HeadCALRERA
         If ULCUS84.Count <> 0 Then
             lobjULCUS84Details = ULCUS84(0) 'always one Record
             lobjULCUS84Details.Update()
@@ -280,7 +280,7 @@ Public Class NTULCORDERTMC
     End Function
 
     Private Function deleteUS19()
-        Dim lobjULCUS19Details As New ULCUS19DetailCALRERA
+        Dim lobjULCUS19Details As ULCUS19DetailCALRERA
         If ULCUS19.Count <> 0 Then
             lobjULCUS19Details = ULCUS19(0) 'always one Record
             lobjULCUS19Details.Delete()
@@ -288,7 +288,7 @@ Public Class NTULCORDERTMC
     End Function
 
     Private Function deleteUS84()
-        Dim lobjULCUS84Details As New ULCUS84HeadCALRERA
+        Dim lobjULCUS84Details As ULCUS84HeadCALRERA
         If ULCUS84.Count <> 0 Then
             lobjULCUS84Details = ULCUS84(0) 'always one Record
             lobjULCUS84Details.Delete()

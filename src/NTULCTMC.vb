@@ -142,7 +142,6 @@ Public Class NTULCTMC
         Dim lbTrans As Boolean
         Try
             lbTrans = BeginTrans("TCDataSource")
-            Dim obj As New NTULCTMC
             If ULCID > 0 Then
                 UpdateWithNoTransaction()
             Else
@@ -304,7 +303,7 @@ Public Class NTULCTMC
     End Function
 
     Private Function updateULCOrder()
-        Dim objULCOrder As New NTULCORDERTMC
+        Dim objULCOrder As NTULCORDERTMC
         If ULCORDER.Count <> 0 Then
             objULCOrder = ULCORDER(0)
             objULCOrder.Update()
@@ -350,7 +349,7 @@ Public Class NTULCTMC
     End Function
 
     Private Function deleteULCOrder()
-        Dim objULCOrder As New NTULCORDERTMC
+        Dim objULCOrder As NTULCORDERTMC
         ' This needs ULCORDER to hold at least one entry. An empty list throws, and Delete
         ' then rolls back.
         objULCOrder = ULCORDER(0)
@@ -536,7 +535,6 @@ Public Class NTVerifyDocument
     ''' </summary>
     Public Function CheckSiteVisitObjection(ByVal plProposalID As Long) As DataSet
         Dim lyCALRERAPlotDetails As New CALRERAPlotDetails
-        Dim lnInParts(18) As Integer
         Dim ldsReport As New DataSet
 
         lyCALRERAPlotDetails.GetPlotDetailsRecord(plProposalID)

@@ -87,8 +87,7 @@ Public Class NT_Objections
                                         & "AND NT_ObjectionHead.ProposalID = " & plProposalID & " " _
                                         & "AND NT_ObjectionHead.ObjHeadID = " & mlObjectionHeadID
 
-                        Dim ayDS As DataSet = GetData(strQuery, "", Nothing, "TCDataSource")
-                        Return ayDS
+                        Return GetData(strQuery, "", Nothing, "TCDataSource")
                     End If
 
                 Else
@@ -629,7 +628,6 @@ Public Class NT_Objections
 
     Public Function GetObjectionList(ByVal plProposalID As Long, Optional ByVal plDocumentID As Long = -1) As DataSet
         Dim sbSQL As New Text.StringBuilder
-        Dim DsData As DataSet
 
         Try
 
@@ -655,8 +653,7 @@ Public Class NT_Objections
                 sbSQL.Append(" AND DOCMAST.DocumentID = " & plDocumentID & " ")
             End If
 
-            DsData = GetData(sbSQL.ToString(), "", Nothing, "TCDataSource")
-            Return DsData
+            Return GetData(sbSQL.ToString(), "", Nothing, "TCDataSource")
 
         Catch eTCP As Exception
             ' After logging, the function returns Nothing.

@@ -101,7 +101,7 @@ Public Class ULCUS20a1TableScheme
     Public Function getUS20aTableSchemeDetails(ByVal plULCUS20a1ID As Long, Optional ByVal ReturnDs As Boolean = False)
         Dim lsSql As New StringBuilder
         Dim loDs As New DataSet
-        Dim tmpULCUS20a1TableScheme As New ULCUS20a1TableScheme
+        Dim tmpULCUS20a1TableScheme As ULCUS20a1TableScheme
         Dim larrULCUS20aTable As New ArrayList
         Try
             lsSQL.Append(" select ULCUS20a1ID,ValueID,NoofTenemets,NoofTenemetsToSold,") _
@@ -126,19 +126,13 @@ Public Class ULCUS20a1TableScheme
         End Try
     End Function
     ''' <summary>
-    ''' Fills the given object in place. The local is only an alias, so setting it to Nothing leaves
-    ''' the caller's object filled. A DBNull in any column makes CType throw.
+    ''' Fills the given object in place. A DBNull in any column makes CType throw.
     ''' </summary>
     Friend Sub Ini_NTULCUS20aTableScheme(ByVal pyDataRow As DataRow, ByVal ayULCUS20aTableScheme As ULCUS20a1TableScheme)
-        Dim yCTDetails As ULCUS20a1TableScheme
-        yCTDetails = ayULCUS20aTableScheme
-
-        yCTDetails.ULCUS20a1ID = CType(pyDataRow.Item("ULCUS20a1ID"), Long)
-        yCTDetails.ValueID = CType(pyDataRow.Item("ValueID"), Long)
-        yCTDetails.NoofTenemets = CType(pyDataRow.Item("NoofTenemets"), Double)
-        yCTDetails.NoofTenemetsToSold = CType(pyDataRow.Item("NoofTenemetsToSold"), Double)
-
-        yCTDetails = Nothing
+        ayULCUS20aTableScheme.ULCUS20a1ID = CType(pyDataRow.Item("ULCUS20a1ID"), Long)
+        ayULCUS20aTableScheme.ValueID = CType(pyDataRow.Item("ValueID"), Long)
+        ayULCUS20aTableScheme.NoofTenemets = CType(pyDataRow.Item("NoofTenemets"), Double)
+        ayULCUS20aTableScheme.NoofTenemetsToSold = CType(pyDataRow.Item("NoofTenemetsToSold"), Double)
     End Sub
     ''' <summary>
     ''' Passing plID 0 and psType "ALL" (in any case) means no filter. The "1=1" lets each filter be

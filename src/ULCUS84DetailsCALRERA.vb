@@ -279,7 +279,7 @@ Public Class ULCUS84DetailsCALRERA
 		Dim strBuilder As New System.Text.StringBuilder
 		Dim odsULCUS84Details As New DataSet
 
-		Dim oULCUS84Details As New ULCUS84DetailsCALRERA
+		Dim oULCUS84Details As ULCUS84DetailsCALRERA
 		Dim arr As New ArrayList
 		Try
 			strBuilder.Append(" Select ULCUS84DetailID,ULCUS84ID,Village,Taluka,SNoHNo,")
