@@ -334,7 +334,7 @@ Public Class CALRERAChallan
 
             End If
 
-            loDs = GetData(lsSql.ToString, "", Nothing, "TCDataSource")
+            loDs = GetData(lsSql, "", Nothing, "TCDataSource")
             ' With no matching challan the empty set is returned and the object is left as it was.
             If loDs.Tables(0).Rows.Count = 0 Then Return loDs
             Ini_CALRERAChallan(loDs.Tables(0).Rows(0))

@@ -2084,7 +2084,7 @@ Public Class CALRERAProposalAppendixA
             ' characters. For example, 7 becomes 10007, then "0007", giving "ABC/0007/" plus the
             ' two-digit year. From 10000 on the number is written in full, e.g. "ABC/12345/" plus
             ' the year.
-            If Trim(Len(CStr(llCounter))) <= 4 Then
+            If Len(CStr(llCounter)) <= 4 Then
                 ' The padding changes only this local copy. The stored CurrentIncount was already
                 ' written above without it.
                 llCounter = 10000 + llCounter

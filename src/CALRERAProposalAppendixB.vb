@@ -1117,7 +1117,7 @@ Public Class CALRERAProposalAppendixB
             sSql.Append("NoOfKitchenClosetProposed =  " & NoOfKitchenClosetProposed)
 
             ' Add the condition
-            sSql.Append(" WHERE ProposalID  = " & CStr(mlProposalID))
+            sSql.Append(" WHERE ProposalID  = " & mlProposalID)
 
             blnTrans = clsDataAccessFunctions.BeginTrans("DataSource")
 

@@ -11,8 +11,8 @@ Public Class CALRERAReconcilChallan
     Private msBankName As String
     Private msBranchName As String
     Private mdChallanAmount As Double = 0.0
-    Private mdtChallanDate As Date = CDate("1/1/1900")
-    Private mdtReconcileDate As Date = CDate("1/1/1900")
+    Private mdtChallanDate As Date = #1/1/1900#
+    Private mdtReconcileDate As Date = #1/1/1900#
     Private msDeptType As String
     Public Property SrNo() As Long
         Get

@@ -12,11 +12,11 @@ Public Class CALRERASanctionDetails
     Private mdNonResiUnits As Double
     Private mdTotalResi_NonResi As Double
     Private msCCNO As String
-    Private mdtCCDate As Date = CDate("1/1/1900")
+    Private mdtCCDate As Date = #1/1/1900#
     Private msPCNO As String
-    Private mdtPCDate As Date = CDate("1/1/1900")
+    Private mdtPCDate As Date = #1/1/1900#
     Private msOCCNo As String
-    Private mdtOCCDate As Date = CDate("1/1/1900")
+    Private mdtOCCDate As Date = #1/1/1900#
     Private mdPlinthArea As Double
 
     Public Property PlinthArea() As Double
@@ -162,9 +162,9 @@ Public Class CALRERASanctionDetails
             " CCNO,CCDate,PCNO,PCDate,OCCNo,OCCDate,PlinthArea "
             sSQL = sSQL & ")" & vbCrLf & "VALUES("
             sSQL = sSQL & mlProposalID & ", "
-            sSQL = sSQL & CStr(mdFSIResidential) & "," & CStr(mdFSINonResidential) & _
-            "," & vbCrLf & CStr(mdResiTenaments) & "," & CStr(mdResiProffOffices) & "," & vbCrLf & CStr(mdNonResiShops) & "," & CStr(mdNonResiOffices) & "," & vbCrLf & CStr(mdNonResiUnits) _
-            & "," & CStr(mdTotalResi_NonResi) & "," & vbCrLf & clsFunctions.GetQuote(CCNO) & "," & clsFunctions.GetQuote(CCDate) & "," & vbCrLf & clsFunctions.GetQuote(PCNO) & "," & clsFunctions.GetQuote(PCDate) & "," & vbCrLf & clsFunctions.GetQuote(OCCNo) & "," & clsFunctions.GetQuote(OCCDate) & "," & mdPlinthArea
+            sSQL = sSQL & mdFSIResidential & "," & mdFSINonResidential & _
+            "," & vbCrLf & mdResiTenaments & "," & mdResiProffOffices & "," & vbCrLf & mdNonResiShops & "," & mdNonResiOffices & "," & vbCrLf & mdNonResiUnits _
+            & "," & mdTotalResi_NonResi & "," & vbCrLf & clsFunctions.GetQuote(CCNO) & "," & clsFunctions.GetQuote(CCDate) & "," & vbCrLf & clsFunctions.GetQuote(PCNO) & "," & clsFunctions.GetQuote(PCDate) & "," & vbCrLf & clsFunctions.GetQuote(OCCNo) & "," & clsFunctions.GetQuote(OCCDate) & "," & mdPlinthArea
             sSQL = sSQL & ")" & vbCrLf
             clsDataAccessFunctions.AddData(sSQL, "BPTMC_SanctionDetails", "TCDataSource")
             clsDataAccessFunctions.CommitTrans(blnIsTransPending, "TCDataSource")

@@ -165,7 +165,7 @@ Public Class NTULCTMC
     Private Function CreateWithNoTransaction()
         Dim lsSQL As New StringBuilder
         Try
-            lsSQL.Append("Insert Into NT_ULC ").Append("(ProposalID, ExtractDetailID,").Append("DocumentStatus , DocumentType, GroupNo, OwnerName ) ").Append("Values (").Append(CStr(mlProposalID) & ", ").Append(CStr(mlExtractDetailID) & ", ").Append(CStr(miDocumentStatus) & "," & CStr(miDocumentType) & "," & CStr(miGroupNo) & "," & GetQuote(msOwnerName) & ")")
+            lsSQL.Append("Insert Into NT_ULC ").Append("(ProposalID, ExtractDetailID,").Append("DocumentStatus , DocumentType, GroupNo, OwnerName ) ").Append("Values (").Append(mlProposalID & ", ").Append(mlExtractDetailID & ", ").Append(miDocumentStatus & "," & miDocumentType & "," & miGroupNo & "," & GetQuote(msOwnerName) & ")")
             ' AddData hands back the new key, and -1 signals a failed insert; in that case no
             ' children are written.
             ULCID = AddData(lsSQL.ToString, "NT_ULC", "TCDataSource")
@@ -283,7 +283,7 @@ Public Class NTULCTMC
         Dim lsSQL As New System.Text.StringBuilder
         Try
 
-            lsSQL.Append(" Update NT_ULC Set ").Append(" ProposalID = ").Append(ProposalID).Append(", ").Append(" ExtractDetailID = ").Append(ExtractDetailID).Append(", ").Append(" DocumentType = ").Append(CInt(miDocumentType)).Append(", ").Append(" GroupNo = ").Append(CInt(miGroupNo)).Append(", ").Append(" DocumentStatus = ").Append(DocumentStatus).Append(", ").Append(" OwnerName = ").Append(GetQuote(OwnerName))
+            lsSQL.Append(" Update NT_ULC Set ").Append(" ProposalID = ").Append(ProposalID).Append(", ").Append(" ExtractDetailID = ").Append(ExtractDetailID).Append(", ").Append(" DocumentType = ").Append(CInt(miDocumentType)).Append(", ").Append(" GroupNo = ").Append(miGroupNo).Append(", ").Append(" DocumentStatus = ").Append(DocumentStatus).Append(", ").Append(" OwnerName = ").Append(GetQuote(OwnerName))
             lsSQL.Append(" Where ULCID = ").Append(ULCID)
             UpdateData(lsSQL.ToString)
             ' For ULCORDER status, only the first entry in ULCORDER is updated.
